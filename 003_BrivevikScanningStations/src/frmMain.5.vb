@@ -1,0 +1,403 @@
+Imports System.Threading
+Imports Microsoft.Win32
+Imports RenleTro.AutoLabel.Core
+Imports RenleTro.Entities
+Imports RenleTro.Brivevik.Core
+Imports RenleTro.Logger
+Imports RenleTro.RFID.Impinj
+Imports Brivevik.ScanningStations.frmMain
+Imports RenleTro.Utilities
+Imports RenleTro.Windows.Forms
+Imports RenleTro.Zebra.BarcodeScanner.SocketScanner
+Imports RenroVo.Brivevik.TagStructure
+
+Partial Public Class FrmMain
+    Inherits System.Windows.Forms.Form
+
+    Private BrivevikCoreClient As CoreClientControl
+    Private TextSizeControl As Single
+
+    Dim MasterPartsList As DataTable
+    Dim TagActivityList As List(Of LLRPControl.TagActivity)
+    Dim salesOrderDetls As List(Of SalesOrderDetl)
+
+    Dim expectedInLastConfig As Integer
+    Dim lastTagCompleted As Boolean
+    Dim currentMode As SysState
+    Dim expectedPartsList As Dictionary(Of String, PartAndCounter)
+    Dim partGridSize As Integer
+
+    Private Sub collectTagActivity()
+        Try
+            Dim updateUnexpected As Boolean = False
+            If TagActivityList.Count <> 0 Then
+                'validate the the tag is on this sales order
+                For Each etag In TagActivityList
+                    Dim brivevik96Tag As Brivevik96 = Nothing
+                    Dim hexString As String = etag.EPCTag.GetHexStringFull()
+                    brivevik96Tag = Brivevik96.TryConvertTagHexToBrivevik96(hexString)
+                    If Not brivevik96Tag Is Nothing Then
+                        Dim logMe As Observation = New Observation
+                        Dim fftmp As DataRow
+                        fftmp = MasterPartsList.NewRow()
+                        Dim partDescription As String
+                        Dim Myreturncode As String
+                        If Me.MasterPartDictionary.ContainsKey(brivevik96Tag.ItemReference) Then
+                            Dim apart As Part = MasterPartDictionary(brivevik96Tag.ItemReference)
+                            Myreturncode = apart.PartNumber
+                            partDescription = apart.Description
+                        Else
+                            ' An item reference that is not in the master dictionary gets this
+                            ' placeholder. Outside EmptySalesOrder mode it falls into the
+                            ' unexpected branch unless the expected list holds that key.
+                            Myreturncode = "NoPartNumberAtASN"
+                            partDescription = ""
+                        End If
+                        ' An observation is built only when the hex string, station name and
+                        ' antenna are all present. Otherwise the tag still goes through the grid
+                        ' logic but is not sent.
+                        If Not String.IsNullOrWhiteSpace(CStr(brivevik96Tag.GetHexStringFull())) AndAlso Not String.IsNullOrWhiteSpace(CStr(App.Configuration.StationName)) AndAlso Not (IsNothing(etag.Antenna)) Then
+                            If Not salesOrderDetls Is Nothing Then
+                                logMe = New Observation(Now, brivevik96Tag.GetHexStringFull(), "", CInt(etag.RSSI.ToString), Myreturncode, brivevik96Tag.ItemReference.ToString, brivevik96Tag.CompanyPrefix.ToString, Me.lblSalesOrder.Text, "", App.Configuration.StationName, etag.Antenna, Observation.ObservationType.Scanners, "", 0, "")
+                            Else
+                                logMe = New Observation(Now, brivevik96Tag.GetHexStringFull(), "", CInt(etag.RSSI.ToString), Myreturncode, brivevik96Tag.ItemReference.ToString, brivevik96Tag.CompanyPrefix.ToString, "EmptySalesOrder", "", App.Configuration.StationName, etag.Antenna, Observation.ObservationType.Scanners, "", 0, "")
+                            End If
+                        Else
+                            'I don't like logging here.
+                            logMe = Nothing
+                            AppLogger.LogMsg(LogLevel.Warning, "logged a tag that was missing data, was not placed in the activity table. (station/customer/epctag)")
+                        End If
+                        ' When no sales order details are loaded and the mode is neither
+                        ' ScannerMode nor EmptySalesOrder, none of the branches below run. No grid
+                        ' row is added, but the observation is still sent.
+                        If Me.salesOrderDetls IsNot Nothing AndAlso currentMode <> SysState.ScannerMode AndAlso currentMode <> SysState.EmptySalesOrder Then
+                            If Me.expectedPartsList.ContainsKey(Myreturncode) Then
+                                Dim foundAPart As PartAndCounter = Me.expectedPartsList.Item(Myreturncode)
+                                ' Only reads up to the expected quantity count toward
+                                ' numCorrectTagsFound. Later reads of the same part number still
+                                ' raise FoundCount, so the grid can show more found than expected.
+                                If foundAPart.partCount.FoundCount < foundAPart.partCount.ExpectedCount Then
+                                    numCorrectTagsFound += 1
+                                    foundAPart.partCount.FoundCount += 1
+
+                                    'update the quantity expected and the quantity found.
+                                    fftmp("MatchKlugeTHISis") = "MatchKlugeTHISis" & expectedInLastConfig.ToString
+                                    fftmp("found") = 1
+                                    fftmp("expected") = 1
+                                    fftmp("PartNumber") = Myreturncode
+                                    fftmp("Description") = partDescription
+                                    fftmp("epc") = hexString
+                                    MasterPartsList.Rows.Add(fftmp)
+                                    AppLogger.LogMsg(LogLevel.Success, "Tag: " & hexString.ToString & " -- Validated on sales order as Part Number: " & Myreturncode & " Description: " & partDescription & ".")
+                                    If logMe IsNot Nothing Then
+                                        logMe.Status = "expected"
+                                    End If
+                                Else
+                                    foundAPart.partCount.FoundCount += 1
+                                    unexpectedTagInField = True
+                                    showMessage(" Unexpected tag in field", Color.Red, 30)
+                                    fftmp("MatchKlugeTHISis") = "MatchKlugeTHISis" & expectedInLastConfig.ToString
+                                    fftmp("PartNumber") = Myreturncode
+                                    fftmp("Description") = partDescription
+                                    fftmp("epc") = hexString.ToString()
+                                    fftmp("expected") = 0
+                                    fftmp("found") = 1
+                                    MasterPartsList.Rows.Add(fftmp)
+                                    AppLogger.LogMsg(LogLevel.Success, "Unexpected Tag: " & hexString.ToString & " -- Validated on sales order as Part Number: " & Myreturncode & " Description: " & partDescription & ".")
+                                    If logMe IsNot Nothing Then
+                                        logMe.Status = "TooManyParts"
+                                    End If
+                                End If
+                            Else
+                                unexpectedTagInField = True
+                                showMessage(" Unexpected tag in field", Color.Red, 30)
+                                fftmp("MatchKlugeTHISis") = "MatchKlugeTHISis" & expectedInLastConfig.ToString
+                                fftmp("PartNumber") = Myreturncode
+                                fftmp("Description") = partDescription
+                                fftmp("epc") = hexString.ToString
+                                fftmp("expected") = 0
+                                fftmp("found") = 1
+                                MasterPartsList.Rows.Add(fftmp)
+                                AppLogger.LogMsg(LogLevel.Success, "Unexpected Tag: " & hexString.ToString & " -- Validated on sales order as Part Number: " & Myreturncode & " Description: " & partDescription & ".")
+                                If logMe IsNot Nothing Then
+                                    logMe.Status = "TooManyParts"
+                                End If
+                            End If
+                            If currentMode = SysState.FlatFile AndAlso logMe IsNot Nothing Then
+                                logMe.Notes = "user has not clicked the stop tag-collection button"
+                            End If
+                        ElseIf currentMode = SysState.ScannerMode Then
+                            fftmp("MatchKlugeTHISis") = "SCANNER MODE"
+                            fftmp("PartNumber") = Myreturncode
+                            fftmp("Description") = partDescription
+                            fftmp("epc") = hexString.ToString()
+                            fftmp("expected") = 1
+                            fftmp("found") = 1
+                            MasterPartsList.Rows.Add(fftmp)
+                            If logMe IsNot Nothing Then
+                                logMe.Notes = "Scanning single parts, not checking against Sales Orders."
+                            End If
+                        ElseIf currentMode = SysState.EmptySalesOrder Then
+                            If Me.expectedPartsList.ContainsKey(Myreturncode) Then
+                                Dim foundAPart As PartAndCounter = Me.expectedPartsList.Item(Myreturncode)
+                                foundAPart.partCount.FoundCount += 1
+                            Else
+                                ' PartCount takes the found count first and the expected count
+                                ' second, so the first read of an unlisted part starts at found 1,
+                                ' expected 0.
+                                Dim foundAPart As New PartAndCounter(Myreturncode, New PartCount(1, 0))
+                                Me.expectedPartsList.Add(foundAPart.partNumber, foundAPart)
+                            End If
+                            fftmp("MatchKlugeTHISis") = "MatchKlugeTHISis" & expectedInLastConfig.ToString
+                            fftmp("PartNumber") = Myreturncode
+                            fftmp("Description") = partDescription
+                            fftmp("epc") = hexString.ToString()
+                            fftmp("expected") = 1
+                            fftmp("found") = 1
+                            MasterPartsList.Rows.Add(fftmp)
+                            If logMe IsNot Nothing Then
+                                logMe.Notes = "Empty Sales Order -- Scanning parts, not checking against Sales Orders and no Sales Order is expected."
+                            End If
+
+                        End If
+
+                        If logMe IsNot Nothing Then
+                            ' Every observation is sent whatever its status or mode. A failed
+                            ' store is only logged.
+                            Dim stored As Boolean = BrivevikCoreClient.LogObservation(logMe)
+                            If stored = False Then
+                                AppLogger.LogMsg(LogLevel.Warning, "unable to store tag {0}. not sure why.", logMe.EPCData)
+                            Else
+                                AppLogger.LogMsg(LogLevel.Success, "tag observation successfully sent to care for storage. (associate to sales order) epc {0}", logMe.EPCData)
+                            End If
+                        End If
+                    End If
+                Next
+                ' The list is emptied after the whole batch, including tags whose hex did not
+                ' convert and were skipped.
+                TagActivityList.Clear()
+            End If
+
+            ' Completion needs every read to be a correct one. With 5 expected, 5 correct and 6
+            ' read, the order is not marked complete and the unexpected count shows 1.
+            If numTagsExpected = numCorrectTagsFound AndAlso numTagsExpected <> 0 Then
+                If numTagsRead = numTagsExpected Then
+                    lastTagCompleted = True
+                    showMessage("Success", Color.LimeGreen, 30)
+                    ActivityLogger.Log("Expected Number of Tags Read (" & numTagsRead.ToString & "). All necessary tags received and validated (" & numTagsExpected.ToString)
+                    ' The timer is stopped before stopTagCollection so no further batch runs after
+                    ' success.
+                    tmrProcessTags.Enabled = False
+                    ' In FlatFile mode no completion record is written to the central service.
+                    If currentMode <> SysState.FlatFile Then
+                        'update the completion time.
+                        Dim sOrderMstr As New SalesOrderMstr()
+                        sOrderMstr.SalesOrderID = Me.lblSalesOrder.Text
+                        sOrderMstr.Status = "complete"
+                        sOrderMstr.CompleteDate = Date.Now
+                        sOrderMstr.TimeStamp = Date.Now
+                        sOrderMstr.AssetQTY = numTagsExpected
+                        Dim sales_Order_Response As CoreResponse = Nothing
+                        Dim upsert As Boolean = BrivevikCoreClient.SalesOrderMstr_Upsert(sOrderMstr, sales_Order_Response)
+                        If upsert = False Then
+                            AppLogger.LogMsg(LogLevel.Warning, "a sales order failed to set it's complete time could not update uspert. error:" & sales_Order_Response.ErrMsg)
+                        Else
+                            AppLogger.LogMsg(LogLevel.Success, "sales order has been complete, setting the complete time." & Me.lblSalesOrder.Text)
+                        End If
+                    End If
+
+                    stopTagCollection(False)
+                End If
+            End If
+            If currentMode <> SysState.ScannerMode AndAlso currentMode <> SysState.EmptySalesOrder Then
+                If numTagsRead > numCorrectTagsFound Then
+                    lblUnexpected.Text = "0"
+                    lblUnexpected.Visible = True
+                    lblUnexpectedHeader.Visible = True
+                    ' With 7 tags read and 5 correct this shows 2.
+                    lblUnexpected.Text = (numTagsRead - numCorrectTagsFound)
+                End If
+
+                ' Walks the first partGridSize row handles, where partGridSize is the number of
+                ' detail lines that had a master part.
+                For i As Integer = 0 To partGridSize - 1
+                    'check to see if the first column is "Expected"
+                    Dim match = GridView1.GetRowCellValue(i, "MatchKlugeTHISis")
+                    ' Per-tag rows carry "MatchKlugeTHISis" plus a number, or "SCANNER MODE", so
+                    ' they never equal "Expected". Only the summary rows from
+                    ' BuildMasterPartsListView get their found count overwritten here.
+                    If TypeOf match Is String AndAlso match = "Expected" Then
+
+                        'get the part number from this row
+                        Dim partNumber = GridView1.GetRowCellValue(i, "PartNumber")
+
+                        'if partNumber is a String, look for it in the dictionary to find the count
+
+                        If TypeOf partNumber Is String AndAlso expectedPartsList.ContainsKey(partNumber) Then
+
+                            Dim wholePartAndCounter As PartAndCounter = expectedPartsList.Item(partNumber)
+
+                            GridView1.SetRowCellValue(i, "found", wholePartAndCounter.partCount.FoundCount)
+
+                        End If
+
+                    End If
+
+                    GridView1.UpdateGroupSummary()
+                Next
+                Me.gcTagList.DataSource = MasterPartsList
+                gcTagList.RefreshDataSource()
+            End If
+
+            Me.GridView1.CollapseAllGroups()
+
+            If currentMode = SysState.ScannerMode Then
+                Me.GridView1.CollapseGroupLevel(1)
+
+            End If
+        Catch ex As Exception
+            AppLogger.LogMsg(LogLevel.Error, "unhandled exception found in the tag collaction process. Error: {0}", ex)
+        End Try
+    End Sub
+
+    Private Sub BuildMasterPartsListView()
+        Try
+            MasterPartsList.Clear()
+            numTagsExpected = 0
+            If Not salesOrderDetls Is Nothing Then
+                For Each detl In salesOrderDetls
+                    ' Qty is added for every detail line, including lines whose part has no entry
+                    ' in expectedPartsList and so get no grid row.
+                    numTagsExpected += detl.Qty
+                    ' Relies on updatePartGroupStructure having filled expectedPartsList for these
+                    ' details.
+                    If Me.expectedPartsList.ContainsKey(detl.PartNumber) Then
+                        Dim foundAPart As PartAndCounter = Me.expectedPartsList.Item(detl.PartNumber)
+                        Dim row As DataRow = MasterPartsList.NewRow()
+                        row("MatchKlugeTHISis") = "Expected"
+                        row("PartNumber") = detl.PartNumber
+                        ' MasterPartDictionary is keyed by item reference, so the part number is
+                        ' first mapped back to its item reference.
+                        If MasterPartDictionary.ContainsKey(extractAPartNumber(foundAPart.partNumber)) Then
+                            Dim masterPart As Part = MasterPartDictionary.Item(extractAPartNumber(foundAPart.partNumber))
+                            row("Description") = masterPart.Description
+                        End If
+
+                        row("expected") = foundAPart.partCount.ExpectedCount
+                        row("found") = 0
+                        MasterPartsList.Rows.Add(row)
+                        GridView1.ClearSelection()
+                        lblExpected.Text = numTagsExpected.ToString
+                        lblExpected.Visible = True
+                        Me.lblTagsExpected.Visible = True
+                    End If
+                Next
+                GridView1.Appearance.Row.Font = New Font("Tahoma", TextSizeControl, FontStyle.Regular)
+                ' With a text size of 12 the row height is 32.
+                GridView1.RowHeight = 20 + TextSizeControl
+            End If
+            Me.gcTagList.DataSource = MasterPartsList
+            gcTagList.RefreshDataSource()
+        Catch ex As Exception
+            AppLogger.LogMsg(LogLevel.Error, "unhandled exception found when building tag list grid. error:", ex)
+        End Try
+
+    End Sub
+    ''' <summary>
+    ''' Returns a copy of the detail carrying the customer order's ID, part number, quantity and
+    ''' description where they differ. It returns Nothing when all four already match or when an
+    ''' exception is caught.
+    ''' </summary>
+    Private Function isValid(ByVal customerOrder As CustomerSalesOrder, ByVal orderDetl As SalesOrderDetl) As SalesOrderDetl
+        Try
+            Dim changeMe As Boolean = False
+            Dim rtn As SalesOrderDetl = orderDetl.Clone()
+            If customerOrder.SalesOrderID <> orderDetl.SalesOrderID Then
+                rtn.SalesOrderID = customerOrder.SalesOrderID
+                changeMe = True
+            End If
+            If customerOrder.PartNumber <> orderDetl.PartNumber Then
+                rtn.PartNumber = customerOrder.PartNumber
+                changeMe = True
+            End If
+            If customerOrder.Qty <> orderDetl.Qty Then
+                rtn.Qty = customerOrder.Qty
+                changeMe = True
+            End If
+            If customerOrder.Description <> orderDetl.Description Then
+                rtn.Description = customerOrder.Description
+                changeMe = True
+            End If
+            If Not changeMe Then
+                Return Nothing
+            End If
+            Return rtn
+        Catch ex As Exception
+            AppLogger.LogMsg(LogLevel.Error, "Unhandled exception caught in isValid(). error: {0}", ex)
+            Return Nothing
+        End Try
+    End Function
+    ''' <summary>
+    ''' Linear scan returning the item reference of the first part whose part number matches, or ""
+    ''' when none does.
+    ''' </summary>
+    Private Function extractAPartNumber(ByVal value As String) As String
+        Try
+            For Each aPart As Part In MasterPartDictionary.Values
+                If aPart.PartNumber = value Then
+                    Return aPart.ItemReference
+                End If
+            Next
+            Return ""
+        Catch ex As Exception
+            AppLogger.LogMsg(LogLevel.Error, "Unhandled exception caught in extractAPartNumber(). error: {0}", ex)
+            Return ""
+        End Try
+    End Function
+    Private Sub updatePartGroupStructure()
+        Try
+            If Not salesOrderDetls Is Nothing Then
+                ' Reset only when details exist. With no details the previous size is kept.
+                partGridSize = 0
+                For Each detl In salesOrderDetls
+                    If Me.MasterPartDictionary.ContainsKey(extractAPartNumber(detl.PartNumber)) = True Then
+                        'next line of code is simply preperation of summary data, not the best practice, but it will work.
+
+                        Dim aSOContext As New PartCount(0, detl.Qty)
+                        Dim aPartAndContext As New PartAndCounter(detl.PartNumber, aSOContext)
+
+                        ' Add throws on a part number repeated across detail lines. The catch then
+                        ' logs it, and the remaining details are skipped.
+                        Me.expectedPartsList.Add(aPartAndContext.partNumber, aPartAndContext)
+                        ' Counts only details whose part is in the master dictionary. This is the
+                        ' number of summary rows the refresh loop walks.
+                        partGridSize = partGridSize + 1
+                    Else
+                        BigMessageBox.Show(" Part: " & detl.PartNumber & " not found in master part list, please check the sales order: " & detl.SalesOrderID & ".", "", MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+                        showMessage("part missing from Master Part List", Color.Red, 30)
+                    End If
+                Next
+            End If
+        Catch ex As Exception
+            AppLogger.LogMsg(LogLevel.Warning, "unhanded exception found while attempting to update the part group structure error:", ex)
+        End Try
+    End Sub
+
+    Private Sub showMessage(ByVal newMessage As String, ByVal theColor As Color, ByVal displayTime As Integer)
+        Try
+            ' displayTime is in seconds, so 30 gives 30000 ms.
+            tmrMessageTime.Interval = displayTime * 1000
+            ' Stopping before restart makes a new message get its full display time instead of the
+            ' remainder of the previous one.
+            tmrMessageTime.Stop()
+            tmrMessageTime.Enabled = False
+            lblMessage.ForeColor = theColor
+            lblMessage.Visible = True
+            lblMessage.Text = newMessage
+            tmrMessageTime.Start()
+            tmrMessageTime.Enabled = True
+        Catch ex As Exception
+            AppLogger.LogMsg(LogLevel.Warning, "unhandled exception found in show message module error:", ex)
+        End Try
+    End Sub
+End Class
