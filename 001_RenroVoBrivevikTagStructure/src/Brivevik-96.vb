@@ -274,7 +274,7 @@ Imports RenroVo.Brivevik.TagStructure.MelleLio
         Dim CheckDigitValue As String
 
         ' Quick and dirty attempt to support tag uri without prefix
-        If Regex.IsMatch(Uri, UriRegexPatternTagShort) Then Uri = UriRegexPatternPrefix & Uri
+        If Regex.IsMatch(Uri, UriRegexPatternTagShort) Then Uri = UriMelleLioTagTypePrefix & Uri
 
         If Not Regex.Match(Uri, UriRegexPatternTag).Success Then
             Throw New EPCUriInvalidException(EncodingScheme, Uri)
@@ -286,7 +286,7 @@ Imports RenroVo.Brivevik.TagStructure.MelleLio
 
             PartitionValue = TagParts(0)
             CompanyPrefixValue = TagParts(1)
-            ItemReferenceValue = CInt(TagParts(2))
+            ItemReferenceValue = CInt(TagParts(3))
             SerialValue = TagParts(3)
             CheckDigitValue = TagParts(4)
             Dim ParsedSerial As Long = CLng(TagParts(4))
@@ -394,6 +394,19 @@ Imports RenroVo.Brivevik.TagStructure.MelleLio
     Protected Shared Function IsCompanyPrefixValid(ByVal _Serial As String) As Boolean
         Return Regex.IsMatch(_Serial, UriRegexPatternCompanyPrefix)
     End Function
+
+    ''' <summary>
+    ''' A blank tag: filter value 0 (AFI 8) and every EPC field zero.
+    ''' </summary>
+    Public Sub New()
+        MyBase.New(NumBits, FilterValueToAFI(FilterValues._Reserved_0))
+    End Sub   ' New
+
+    Public Sub New(ByVal FilterValue As FilterValues, ByVal Serial As Long)
+        Me.New()
+        Me.FilterValue = FilterValue
+        Me.Serial = Serial
+    End Sub   ' New
 
     Protected Friend Sub New(ByVal Gen2PC As UInt16, ByVal EPCData() As UInt16)
         MyBase.New()

@@ -181,10 +181,11 @@ Namespace MelleLio
         Protected Shared Function CreateEPCDataArray(ByVal NumWords As Integer, ByVal Header As Byte, ByVal SubHeader As Byte) As UShort()
 
             ' Create array with capacity for all data words
-            CreateEPCDataArray = New UShort(NumWords - 1) {}
+            Dim EPCData() As UShort = New UShort(NumWords - 1) {}
 
             ' Initialize first word
-            CreateEPCDataArray(0) = CUShort(CUShort(Header) << 8 Or SubHeader)
+            EPCData(0) = CUShort(CUShort(Header) << 8 Or SubHeader)
+            Return EPCData
 
         End Function
 
