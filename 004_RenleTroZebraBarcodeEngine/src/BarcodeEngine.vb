@@ -48,6 +48,20 @@ Public Class BarcodeEngine
         End Get
     End Property
 
+    Public Sub New()
+        m_ConnectedScanners = New SortedList(Of Integer, Scanner)
+        Try
+            m_CoreScanner = New CCoreScannerClass
+            AddHandler m_CoreScanner.PNPEvent, AddressOf GotPnPEvent
+            AddHandler m_CoreScanner.BarcodeEvent, AddressOf GotBarCodeData
+            AddHandler m_CoreScanner.ImageEvent, AddressOf GotImage
+        Catch ex As Exception
+            ' Without the driver m_CoreScanner stays Nothing, and Open says so.
+            m_CoreScanner = Nothing
+            AppLogger.LogMsg(LogLevel.ERR1, "excNew", ex)
+        End Try
+    End Sub
+
     Public Function Open() As Integer
         If m_CoreScanner Is Nothing Then Throw New Exception("Core Scanner not initialised - Ensure you haven't enabled the Barcode Scanner support in the Zebra Scanner Configurator application")
 
@@ -178,7 +192,7 @@ Public Class BarcodeEngine
                 AppLogger.LogMsg(LogLevel.ERR1, "excExecuteSimpleCommand", ex)
             End Try
         End If
-        Return iStatus = 0
+        Return m_isOpen AndAlso iStatus = 0
     End Function
 #End Region
 
@@ -203,7 +217,7 @@ Public Class BarcodeEngine
         If m_isOpen Then
             Try
                 m_CoreScanner.Close(0, iStatus)
-                m_isOpen = iStatus = 0
+                m_isOpen = iStatus <> 0
                 If Not m_isOpen Then
                     m_ConnectedScanners.Clear()
                 End If

@@ -376,7 +376,7 @@ Public Class CMDDeviceSwitchHostMode
   End Sub
 
   Public Sub New(ByVal ScannerId As Integer, ByVal newHostMode As USBHostMode, ByVal Silent As Boolean, ByVal Permanent As Boolean)
-    scannerID = ScannerId
+    Me.scannerID = ScannerId
     HostMode = GetHostModeCode(newHostMode)
     SilentSwitch = Silent
     PermChange = Permanent

@@ -21,7 +21,7 @@ Namespace RenleTro.Logger
         Warn = 4
         WARN_LEVEL = 4
         [Error] = 5
-        ERR = 5
+        ERR1 = 5
         ERR_LEVEL = 5
         ErrorLevel = 5
         SeriousError = 6

@@ -20,7 +20,7 @@ Namespace My.Resources
         Friend ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
             Get
                 If Object.ReferenceEquals(resourceMan, Nothing) Then
-                    Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("NorthernAppex.Zebra.ScanToConnect.Resources", GetType(Resources).Assembly)
+                    Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("RenleTro.Zebra.BarcodeEngine.Resources", GetType(Resources).Assembly)
                     resourceMan = temp
                 End If
                 Return resourceMan
@@ -39,6 +39,42 @@ Namespace My.Resources
             Set(ByVal value As Global.System.Globalization.CultureInfo)
                 resourceCulture = value
             End Set
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to &lt;inArgs&gt;&lt;scannerID&gt;{0}&lt;/scannerID&gt;&lt;cmdArgs&gt;&lt;arg-string&gt;{1}&lt;/arg-string&gt;&lt;arg-bool&gt;{2}&lt;/arg-bool&gt;&lt;arg-bool&gt;{3}&lt;/arg-bool&gt;&lt;/cmdArgs&gt;&lt;/inArgs&gt;.
+        '''</summary>
+        Friend ReadOnly Property CMDDeviceSwitchHostMode() As String
+            Get
+                Return ResourceManager.GetString("CMDDeviceSwitchHostMode", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to &lt;inArgs&gt;&lt;/inArgs&gt;.
+        '''</summary>
+        Friend ReadOnly Property CMDGetDeviceTopology() As String
+            Get
+                Return ResourceManager.GetString("CMDGetDeviceTopology", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to &lt;inArgs&gt;&lt;cmdArgs&gt;&lt;arg-int&gt;{0}&lt;/arg-int&gt;&lt;arg-int&gt;{1}&lt;/arg-int&gt;&lt;arg-int&gt;{2}&lt;/arg-int&gt;&lt;arg-int&gt;{3}&lt;/arg-int&gt;&lt;/cmdArgs&gt;&lt;/inArgs&gt;.
+        '''</summary>
+        Friend ReadOnly Property CMDGetPairingBarcode() As String
+            Get
+                Return ResourceManager.GetString("CMDGetPairingBarcode", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to &lt;inArgs&gt;&lt;scannerID&gt;{0}&lt;/scannerID&gt;&lt;cmdArgs&gt;&lt;arg-int&gt;{1}&lt;/arg-int&gt;&lt;/cmdArgs&gt;&lt;/inArgs&gt;.
+        '''</summary>
+        Friend ReadOnly Property CMDSetAction() As String
+            Get
+                Return ResourceManager.GetString("CMDSetAction", resourceCulture)
+            End Get
         End Property
     End Module
 End Namespace
