@@ -62,6 +62,23 @@ Partial Public Class CoreClientControl
     Public Event AuthenticationChanged As AuthenticationChangedDelegate
 #End Region
 
+#Region "Constructor"
+    ''' <summary>
+    ''' The worker is not started here; Start runs it. Its first pass builds the CoreClient on the
+    ''' named endpoint through the reconnect branch, and the station counts as not authenticated
+    ''' until the service answers.
+    ''' </summary>
+    Public Sub New(ByVal EndPointName As String, ByVal SerialNumber As String)
+        m_AutomaticReconnectEvent = New ManualResetEvent(False)
+        m_LogoffEvent = New ManualResetEvent(False)
+        m_SubscribeEvent = New ManualResetEvent(False)
+        m_StationStatus = New StationStatus(TimeSpan.Zero, False, False)
+        m_StationAuthRsp = New CoreAuthResponse(ErrorCode.Uninitialized, My.Resources.ConnectionError)
+        Init(EndPointName, SerialNumber)
+        m_AutomaticReconnectEvent.Set()
+    End Sub
+#End Region
+
 #Region "Private Methods"
 
     ''' <summary>
@@ -605,10 +622,14 @@ Partial Public Class CoreClientControl
                                 ' it.
                                 BackoffTimer.Reset()
 
-                                ' m_Cli exists only after the reconnect branch has created it,
-                                ' which requires Restart to have been called. With m_Cli
-                                ' Nothing, SyncLock throws, and the outer Catch logs it before
-                                ' the next pass.
+                                ' m_Cli is built by the reconnect branch, which the constructor
+                                ' asks for first. A client dropped after a failed call (Nothing)
+                                ' or a faulted one cannot sign in, so a reconnect is asked for
+                                ' and the next pass builds a new one.
+                                If (m_Cli Is Nothing OrElse m_Cli.State = CommunicationState.Faulted) Then
+                                    m_AutomaticReconnectEvent.Set()
+                                    Continue Do
+                                End If
                                 SyncLock m_Cli
                                     AppLogger.LogMsg(LogLevel.ExtremeDebug, My.Resources.StationControlTryAuth)
                                     AuthenticateStation()
@@ -846,8 +867,12 @@ Partial Public Class CoreClientControl
                 End If
             Catch ex As Exception
                 ' Close or StationLogOff can throw on a broken channel, and Abort releases it
-                ' without further communication.
-                m_Cli.Abort()
+                ' without further communication. Under Mono, Abort of a client whose channel
+                ' never connected tries to connect first and throws; that must not end the thread.
+                Try
+                    m_Cli.Abort()
+                Catch abortEx As Exception
+                End Try
             Finally
                 m_Cli = Nothing
             End Try
@@ -876,6 +901,8 @@ Partial Public Class CoreClientControl
                     m_StationAuthRsp = m_Cli.AuthenticateStation(m_SerialNumber)
                 Catch ex As Exception
                     AppLogger.LogMsg(LogLevel.ExtremeDebug, My.Resources.AuthenticationFault, ex)
+                    ' No answer: the last reply must not keep the station signed in.
+                    m_StationAuthRsp = New CoreAuthResponse(ErrorCode.NoResponse, ex.Message)
                 End Try
 
                 ret = (Not m_StationAuthRsp.IsError)

@@ -248,8 +248,12 @@ Public Class CoreUIClientControl : Inherits RenleTro.Threading.ThreadManager
 
             End If
         Catch ex As Exception
-            ' Abort releases the channel when Unsubscribe or Close throws.
-            Me.m_SvcClnt.Abort()
+            ' Abort releases the channel when Unsubscribe or Close throws. Under Mono, Abort of
+            ' a client whose channel never connected tries to connect first and throws.
+            Try
+                Me.m_SvcClnt.Abort()
+            Catch abortEx As Exception
+            End Try
         Finally
             ' Always cleared, so IsConnected stays false until ThreadMain builds a new client.
             Me.m_SvcClnt = Nothing

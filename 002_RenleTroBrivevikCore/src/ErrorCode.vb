@@ -24,5 +24,6 @@ Public Enum ErrorCode
     ServerFault = 13
     NoResponse = 14
     BaseNotAuthorized = 15
+    Uninitialized = 16
     Unknown = 255
 End Enum

@@ -17,6 +17,27 @@ Public Class Observation
 		' Nothing to do here
 	End Sub
 
+	''' <summary>
+	''' Every member in the order of ToString; EPCData is parsed into TagId as when it is set.
+	''' </summary>
+	Public Sub New(ObservationTime As Date, EPCData As String, SerializedTID As String, RSSI As Integer, PartNumber As String, ItemReference As String, CompanyPrefix As String, SalesOrder As String, Status As String, StationName As String, Antenna As Integer, ObsType As ObservationType, UserId As String, ErrorCode As Integer, Notes As String)
+		Me.ObservationTime = ObservationTime
+		Me.EPCData = EPCData
+		Me.SerializedTID = SerializedTID
+		Me.RSSI = RSSI
+		Me.PartNumber = PartNumber
+		Me.ItemReference = ItemReference
+		Me.CompanyPrefix = CompanyPrefix
+		Me.SalesOrder = SalesOrder
+		Me.Status = Status
+		Me.StationName = StationName
+		Me.Antenna = Antenna
+		Me.ObsType = ObsType
+		Me.UserId = UserId
+		Me.ErrorCode = ErrorCode
+		Me.Notes = Notes
+	End Sub
+
 #End Region
 
 #Region "Public Members"

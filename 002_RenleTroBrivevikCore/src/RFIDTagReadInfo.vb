@@ -70,6 +70,17 @@ Partial Public Class RFIDTagReadInfo
 	Public Sub New(ByVal Timestamp As Date, ByVal EPCData As EPCEncoding, ByVal Antenna As Integer, ByVal ObsType As ObservationType)
 		Me.New(Timestamp, EPCData, Nothing, Antenna, ObsType)
 	End Sub
+
+	''' <summary>
+	''' The tag goes through TagId, so EPCData becomes its full hex string.
+	''' </summary>
+	Public Sub New(ByVal Timestamp As Date, ByVal EPCData As EPCEncoding, ByVal TagTID As String, ByVal Antenna As Integer, ByVal ObsType As ObservationType)
+		ObservationTime = Timestamp
+		TagId = EPCData
+		SerializedTID = TagTID
+		Me.Antenna = Antenna
+		Me.ObsType = ObsType
+	End Sub
 #End Region
 #Region "Public Members"
 	''' <summary>
