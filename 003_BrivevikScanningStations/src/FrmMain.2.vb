@@ -26,11 +26,6 @@ Partial Public Class FrmMain
 
 #Region "Variables"
 
-    Protected mRFIDCtrl As LLRPControl
-    ''' <summary>
-    ''' This is Shared, so every FrmMain instance reads and sets the same flag.
-    ''' </summary>
-    Protected Shared mReaderCanError As Boolean
 
     Private mFontSize As Single
     Private mStatisticsDict As Dictionary(Of String, String)
@@ -39,22 +34,15 @@ Partial Public Class FrmMain
 
 
 #Region "Declarations"
-    Protected numTagsExpected As Integer
     Private mOrderInProgress As Boolean
     ''' <summary>
     ''' The dictionary is keyed by the PartNo cell value and read when a part group's expected
     ''' footer is computed.
     ''' </summary>
     Private mPartAndCounterDict As Dictionary(Of String, PartAndCounter)
-    Public PartToAdd As Part
 #End Region
 
 #Region "Controls"
-    Friend WithEvents tmrReaderStartupExpire As System.Windows.Forms.Timer
-    Friend WithEvents lblStationName As System.Windows.Forms.Label
-    Friend WithEvents lblReaderStatus As System.Windows.Forms.Label
-    Friend WithEvents GridView1 As DevExpress.XtraGrid.Views.Grid.GridView
-    Friend WithEvents btnFlatFile As System.Windows.Forms.PictureBox
 #End Region
 
 #Region "GridView Events"
@@ -84,8 +72,8 @@ Partial Public Class FrmMain
 
                             ' A part missing from the dictionary shows a blank footer instead of
                             ' 0. For example, if "A100" has ExpectedCount 4, its footer shows 4.
-                            If (TypeOf partNo Is String) AndAlso mPartAndCounterDict.ContainsKey(CType(partNo, String)) Then
-                                Dim mPart As PartAndCounter = mPartAndCounterDict(CType(partNo, String))
+                            If (TypeOf partNo Is String) AndAlso dictPartCounters.ContainsKey(CType(partNo, String)) Then
+                                Dim mPart As PartAndCounter = dictPartCounters(CType(partNo, String))
                                 e.TotalValue = mPart.partCount.ExpectedCount
                             Else
                                 e.TotalValue = ""
@@ -291,7 +279,7 @@ Partial Public Class FrmMain
                 ApplyOptions()
 
                 If App.Configuration.BarcodeRepeaterEnabled Then
-                    StartBarcodeRepeater()
+                    InitializeBarcodeRepeater()
                 End If
 
 
@@ -318,23 +306,23 @@ Partial Public Class FrmMain
 
 
                 'If we need to, update the Statistic Seed Name Dictionary - Antenna1's StatName with the value of Antenna1's UserId passed
-                If Not mStatisticsDict(GetString(3238)) = App.Configuration.Ant1UserId Then
-                    mStatisticsDict(GetString(3238)) = App.Configuration.Ant1UserId
+                If Not DictAntennas(GetString(3238)) = App.Configuration.Ant1UserId Then
+                    DictAntennas(GetString(3238)) = App.Configuration.Ant1UserId
                 End If
 
                 'If we need to, update the Statistic Seed Name Dictionary - Antenna2's StatName with the value of Antenna2's UserId passed
-                If Not mStatisticsDict(GetString(3260)) = App.Configuration.Ant2UserId Then
-                    mStatisticsDict(GetString(3260)) = App.Configuration.Ant2UserId
+                If Not DictAntennas(GetString(3260)) = App.Configuration.Ant2UserId Then
+                    DictAntennas(GetString(3260)) = App.Configuration.Ant2UserId
                 End If
 
                 'If we need to, update the Statistic Seed Name Dictionary - Antenna3's StatName with the value of Antenna3's UserId passed
-                If Not mStatisticsDict(GetString(3282)) = App.Configuration.Ant3UserId Then
-                    mStatisticsDict(GetString(3282)) = App.Configuration.Ant3UserId
+                If Not DictAntennas(GetString(3282)) = App.Configuration.Ant3UserId Then
+                    DictAntennas(GetString(3282)) = App.Configuration.Ant3UserId
                 End If
 
                 'If we need to, update the Statistic Seed Name Dictionary - Antenna4's StatName with the value of Antenna4's UserId passed
-                If Not mStatisticsDict(GetString(3304)) = App.Configuration.Ant4UserId Then
-                    mStatisticsDict(GetString(3304)) = App.Configuration.Ant4UserId
+                If Not DictAntennas(GetString(3304)) = App.Configuration.Ant4UserId Then
+                    DictAntennas(GetString(3304)) = App.Configuration.Ant4UserId
                 End If
 
 
@@ -343,24 +331,24 @@ Partial Public Class FrmMain
                 ' Font sizes map to 11, 13 or 15 points, and any other value falls back to 13.
                 Select Case SavedView_Font_Size
                     Case GetString(3326)
-                        mFontSize = 11
+                        FontSize = 11
 
                     Case GetString(816)
-                        mFontSize = 13
+                        FontSize = 13
 
                     Case GetString(3340)
-                        mFontSize = 15
+                        FontSize = 15
 
                     Case Else
-                        mFontSize = 13
+                        FontSize = 13
 
                 End Select
 
-                GridView1.Appearance.Row.Font = New Font(GetString(3418), mFontSize, FontStyle.Regular)
+                GridView1.Appearance.Row.Font = New Font(GetString(3418), FontSize, FontStyle.Regular)
                 ' Row height is 20 plus the font size, so 13 gives 33. The group footer delta is
                 ' the font size minus 6, so 13 gives 7.
-                GridView1.RowHeight = CInt(20 + mFontSize)
-                GridView1.Appearance.GroupFooter.FontSizeDelta = CInt(mFontSize - 6)
+                GridView1.RowHeight = CInt(20 + FontSize)
+                GridView1.Appearance.GroupFooter.FontSizeDelta = CInt(FontSize - 6)
 
                 If Not (mRFIDCtrl Is Nothing) Then
 
@@ -474,7 +462,7 @@ Partial Public Class FrmMain
         Try
 
             Dim view As GridView = CType(c, GridView)
-            Dim mFont As New System.Drawing.Font(view.PaintAppearance.GroupRow.Font.FontFamily, mFontSize, FontStyle.Regular)
+            Dim mFont As New System.Drawing.Font(view.PaintAppearance.GroupRow.Font.FontFamily, FontSize, FontStyle.Regular)
 
             e.Appearance.Font = mFont
 

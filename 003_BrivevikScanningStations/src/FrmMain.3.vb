@@ -54,16 +54,16 @@ Partial Public Class FrmMain
         Try
             ActivityLogger.Log("Lookup Sales Order Clicked")
 
-            SetState(SysState.Idle)
+            ChangeState(SysState.Idle)
 
-            PartsByNumber.Clear()
+            dictPartCounters.Clear()
 
             Dim detlResp As New SalesOrderDetlListResp
             Dim soMstr As New SalesOrderMstr
 
-            If (Not coreCtrl Is Nothing) And coreCtrl.IsConnected Then
+            If (Not mClient Is Nothing) And mClient.IsConnected Then
 
-                If Not coreCtrl.SalesOrderMstr_GetBySalesOrderID(txtBarcode.Text, soMstr) Then
+                If Not mClient.SalesOrderMstr_GetBySalesOrderID(txtBarcode.Text, soMstr) Then
                     AppLogger.LogMsg(LogLevel.WARN_LEVEL, "FrmMain.btnLookup_Click could not read the sales order master record")
                 End If
 
@@ -103,7 +103,7 @@ Partial Public Class FrmMain
 
                         coreResp = New CoreResponse()
 
-                        If coreCtrl.SalesOrderMstr_Upsert(newMstr, coreResp) Then
+                        If mClient.SalesOrderMstr_Upsert(newMstr, coreResp) Then
                             ' Even entries hold the part numbers
                             For j As Integer = 0 To fields.Length - 2 Step 2
                                 Dim detl As New SalesOrderDetl()
@@ -115,7 +115,7 @@ Partial Public Class FrmMain
 
                                 ' The first failed insert returns at once, leaving the master
                                 ' record and any lines inserted so far in the local store.
-                                If Not coreCtrl.SalesOrderDetl_Insert(detl, coreResp) Then
+                                If Not mClient.SalesOrderDetl_Insert(detl, coreResp) Then
                                     AppLogger.LogMsg(LogLevel.WARN_LEVEL, "Unable to save sales order " + txtBarcode.Text + ": " + coreResp.ErrMsg)
                                     Return
                                 End If
@@ -130,22 +130,22 @@ Partial Public Class FrmMain
                         Return
                     End If
 
-                    If Not coreCtrl.SalesOrderMstr_GetBySalesOrderID(txtBarcode.Text, soMstr) Then
+                    If Not mClient.SalesOrderMstr_GetBySalesOrderID(txtBarcode.Text, soMstr) Then
                         AppLogger.LogMsg(LogLevel.WARN_LEVEL, "FrmMain.btnLookup_Click could not read the sales order master record")
                     End If
 
-                    If Not coreCtrl.SalesOrderMstr_GetBySalesOrderID(txtBarcode.Text, soMstr) Then
+                    If Not mClient.SalesOrderMstr_GetBySalesOrderID(txtBarcode.Text, soMstr) Then
                         AppLogger.LogMsg(LogLevel.WARN_LEVEL, "FrmMain.btnLookup_Click could not read the sales order master record")
                     End If
                 End If
 
                 ' Details are always read back from the local store, so a freshly fetched order
                 ' goes through the same path as one already held locally.
-                If Not coreCtrl.SalesOrderDetl_GetAllBySalesOrderID(txtBarcode.Text, detlResp) Then
+                If Not mClient.SalesOrderDetl_GetAllBySalesOrderID(txtBarcode.Text, detlResp) Then
                     AppLogger.LogMsg(LogLevel.WARN_LEVEL, "FrmMain.btnLookup_Click could not read the sales order detail records")
-                    ShowStatusMessage("Unable to retrieve sales order " + txtBarcode.Text, Color.Red, 15)
+                    showMessage("Unable to retrieve sales order " + txtBarcode.Text, Color.Red, 15)
                 ElseIf detlResp.SalesOrderDetlList.Count = 0 Then
-                    ShowStatusMessage("No parts found for sales order " + txtBarcode.Text, Color.Red, 15)
+                    showMessage("No parts found for sales order " + txtBarcode.Text, Color.Red, 15)
                     ActivityLogger.Log("Empty sales order: " + txtBarcode.Text)
 
                     ' If the operator answers No, the state stays Idle as set at the start of the
@@ -153,33 +153,33 @@ Partial Public Class FrmMain
                     If BigMessageBox.Show(System.Environment.NewLine + "This sales order has no parts listed." + System.Environment.NewLine + System.Environment.NewLine + "Do you want to scan parts for this sales order anyway?",
                                           "Empty Sales Order", MessageBoxButtons.YesNo, MessageBoxIcon.Question,
                                           MessageBoxDefaultButton.Button1) = System.Windows.Forms.DialogResult.Yes Then
-                        SetState(SysState.EmptySalesOrder)
+                        ChangeState(SysState.EmptySalesOrder)
                     End If
                 Else
                     lblSalesOrder.Text = txtBarcode.Text
-                    salesOrderDetails = detlResp.SalesOrderDetlList
+                    lstSalesOrderDetls = detlResp.SalesOrderDetlList
 
-                    PositionWinFormForSO()
+                    updatePartGroupStructure()
 
                     ' PartsByNumber was emptied at the start of the lookup, so this branch runs
                     ' only if the calls made since then have filled it.
-                    If PartsByNumber.Count > 0 Then
+                    If dictPartCounters.Count > 0 Then
                         ActivityLogger.Log("Sales order loaded: " + txtBarcode.Text)
-                        ShowStatusMessage("Sales Order: " + txtBarcode.Text, Color.Black, 15)
+                        showMessage("Sales Order: " + txtBarcode.Text, Color.Black, 15)
 
-                        SetState(SysState.SalesOrder)
+                        ChangeState(SysState.SalesOrder)
 
-                        LoadSalesOrderParts()
+                        BuildMasterPartsListView()
 
                         AppLogger.LogMsg(LogLevel.TRACE_LEVEL, "Sales order loaded: " + txtBarcode.Text)
 
                         If mRFIDCtrl_isConnected Then
-                            StartTagReading()
+                            EnableRFIDReading()
                         End If
                     End If
                 End If
             Else
-                ShowStatusMessage("Not connected to the server", Color.Red, 10)
+                showMessage("Not connected to the server", Color.Red, 10)
             End If
 
         Catch ex As Exception
@@ -211,18 +211,18 @@ Partial Public Class FrmMain
         Try
             ActivityLogger.Log("Reset Statistics Clicked")
             ' Call the same routine that gets triggered when a SalesOrder is read to clear out the underlying PartsByNumber Dictionary
-            PartsByNumber.Clear()
+            dictPartCounters.Clear()
             ' Update this particl Pallet and Part Counter as if the SalesOrder was scanned
 
-            If CurrentSysState <> SysState.ScannerMode Then
-                PositionWinFormForSO() ' Pattern after SO
+            If mSysState <> SysState.ScannerMode Then
+                updatePartGroupStructure() ' Pattern after SO
                 lblMessage.Text = ""
                 tmrMessageTime.Enabled = False
                 tmrMessageTime.Stop()
             End If
 
             ' Reset the common TAG statistics too
-            ResetStatistics()
+            ClearRFIDScannerLists()
             ThePallet = 1
 
 
@@ -232,7 +232,7 @@ Partial Public Class FrmMain
 
             ' The pallet label is reset only when an order or an empty order is active, so in free
             ' scan it keeps its text.
-            If (lblSalesOrder.Text <> "") Or CurrentSysState = SysState.EmptySalesOrder Then
+            If (lblSalesOrder.Text <> "") Or mSysState = SysState.EmptySalesOrder Then
 
                 lblCurrentPallet.Text = "1"
 
@@ -247,7 +247,7 @@ Partial Public Class FrmMain
 
             ' Clearing the activity list last leaves nothing from before the reset in it once
             ' reading resumes.
-            lstTagActivity.Clear()
+            aTagActivity.Clear()
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.ERR_LEVEL, "FrmMain.btnReset_Click encountered an error: {0}", ex)
         End Try
@@ -258,7 +258,7 @@ Partial Public Class FrmMain
 
         ' Stop collecting the RFID codes
         Try
-            If (CurrentSysState = SysState.EmptySalesOrder) Then
+            If (mSysState = SysState.EmptySalesOrder) Then
                 lblExpected.Visible = True
                 lblTagsExpected.Visible = True
             End If
@@ -267,7 +267,7 @@ Partial Public Class FrmMain
 
             ConnectBarcodeReader(False)
 
-            SetState(SysState.Idle)
+            ChangeState(SysState.Idle)
 
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.ERR_LEVEL, "frmMain.btnStopReader_Click encountered an error: {0}", ex)
@@ -285,7 +285,7 @@ Partial Public Class FrmMain
                 ' restores PartsByNumber and both tag counts from these values.
                 BackupList.Clear()
 
-                For Each part In PartsByNumber
+                For Each part In dictPartCounters
                     BackupList.Add(DirectCast(part.Value.Clone, PartAndCounter))
                 Next
 
@@ -299,7 +299,7 @@ Partial Public Class FrmMain
 
                 lblCurrentPallet.Text = ThePallet.ToString
 
-                ShowStatusMessage("Pallet Number set to: " + ThePallet.ToString, Color.Black, 15)
+                showMessage("Pallet Number set to: " + ThePallet.ToString, Color.Black, 15)
 
                 AppLogger.LogMsg(LogLevel.TRACE_LEVEL, "Pallet Number set to: " + ThePallet.ToString)
                 ActivityLogger.Log("Pallet Number set to: " + ThePallet.ToString)
@@ -322,7 +322,7 @@ Partial Public Class FrmMain
                                  "Confirm", MessageBoxButtons.YesNo, MessageBoxIcon.Question,
                                  MessageBoxDefaultButton.Button1)
                 If rslt = System.Windows.Forms.DialogResult.Yes Then
-                    SetState(SysState.ScannerMode)
+                    ChangeState(SysState.ScannerMode)
                 Else
                     tsFreeScan.IsOn = False
                 End If
@@ -359,7 +359,7 @@ Partial Public Class FrmMain
                     ' reset of the counters.
                     ResetCounter()
 
-                    For Each Part In PartsByNumber
+                    For Each Part In dictPartCounters
                         Part.Value.partCount.FoundCount = 0
                     Next
 
@@ -372,14 +372,14 @@ Partial Public Class FrmMain
 
                     lblFound.Text = numTagsRead
 
-                    PartsByNumber.Clear()
+                    dictPartCounters.Clear()
 
                     NumParts = 0
 
                     For Each BackupPart In BackupList
                         ' The keys come from a snapshot of a dictionary, so they are unique and
                         ' Add does not throw for a duplicate part number.
-                        PartsByNumber.Add(BackupPart.partNumber, DirectCast(BackupPart.Clone, PartAndCounter))
+                        dictPartCounters.Add(BackupPart.partNumber, DirectCast(BackupPart.Clone, PartAndCounter))
                         NumParts += 1
                     Next
 
@@ -394,8 +394,8 @@ Partial Public Class FrmMain
 
                 objectsToRemove = New List(Of DataRow)
 
-                For Each EPC In EPCList
-                    For Each row As DataRow In dt.Rows
+                For Each EPC As String In EPCList
+                    For Each row As DataRow In dtaTagList.Rows
                         If row("EPC").ToString() = EPC Then
                             objectsToRemove.Add(row)
                         End If
@@ -407,7 +407,7 @@ Partial Public Class FrmMain
 
                 For Each row In objectsToRemove
                     'Get rid of EPC numbers that were already encountered
-                    dt.Rows.Remove(row)
+                    dtaTagList.Rows.Remove(row)
                 Next
 
 
@@ -416,9 +416,9 @@ Partial Public Class FrmMain
 
                 EPCList.Clear()
 
-                If CurrentSysState <> SysState.ScannerMode Then
+                If mSysState <> SysState.ScannerMode Then
 
-                    If CurrentSysState = SysState.EmptySalesOrder Then
+                    If mSysState = SysState.EmptySalesOrder Then
                         ' The unexpected count is updated here only for an empty sales order. For
                         ' example, 12 tags read with 9 correct shows 3 unexpected.
                         If (numTagsRead > numCorrectTagsFound) Then
@@ -433,7 +433,7 @@ Partial Public Class FrmMain
                     End If
                 End If
 
-                ShowStatusMessage("Set to Pallet: " + ThePallet.ToString, Color.Black, 5)
+                showMessage("Set to Pallet: " + ThePallet.ToString, Color.Black, 5)
 
                 ActivityLogger.Log("Rescanning pallet number: " + ThePallet.ToString)
                 AppLogger.LogMsg(LogLevel.TRACE_LEVEL, "Rescanning pallet number: " + ThePallet.ToString)

@@ -94,8 +94,8 @@ Partial Public Class FrmMain
                 '=====================================================================
                 ' Set our scanned pallets back to 1
                 '=====================================================================
-                If systemState <> SysState.ScannerMode And systemState <> SysState.NewPart Then
-                    numCurrentPallet = 1
+                If mSysState <> SysState.ScannerMode And mSysState <> SysState.NewPart Then
+                    ThePallet = 1
                     lblCurrentPallet.Text = "Bin #1"
 
                     '=====================================================================
@@ -183,7 +183,7 @@ Partial Public Class FrmMain
                 '=====================================================================
                 ' Check to see if we're in any free scan mode
                 '=====================================================================
-                If systemState <> SysState.ScannerMode Then
+                If mSysState <> SysState.ScannerMode Then
                     ' The free scan toggle is forced off in every state but scanner mode.
                     tsFreeScan.IsOn = False
                 End If
@@ -191,14 +191,14 @@ Partial Public Class FrmMain
                 '=====================================================================
                 ' Only enable the input if we're connected to the core
                 '=====================================================================
-                If lblCoreStatus.BackColor = Color.LimeGreen And systemState <> SysState.ScannerMode Then
+                If lblCoreStatus.BackColor = Color.LimeGreen And mSysState <> SysState.ScannerMode Then
                     EnableDisableInput(True)
                 End If
 
                 '=====================================================================
                 ' Finally, start scanning, if we're not in freescan
                 '=====================================================================
-                If systemState = SysState.NewPart Then
+                If mSysState = SysState.NewPart Then
                     EnableRFIDReading()
                     ShowMessage("Scan your tag to update it to the current part", Color.Black, 86400)
                 End If
@@ -214,8 +214,8 @@ Partial Public Class FrmMain
                 End If
                 ' The part counters are replaced with a new empty dictionary, so no counts carry
                 ' over into the fault screen.
-                oPartAndCounters = New Dictionary(Of String, PartAndCounter)
-                Call LoadNextScanScreen(SysState.RFIDReaderFault)
+                dictPartCounters = New Dictionary(Of String, PartAndCounter)
+                Call ChangeState(SysState.RFIDReaderFault)
             ElseIf lblReaderStatus.BackColor = Color.Red Then
                 'Somehow reader disconnected, not managed as above
                 ShowMessage("Reader was disconnected, bins have reset.", Color.Red, 7)
@@ -238,14 +238,14 @@ Partial Public Class FrmMain
             ' connected. The rest of the reset needs a connected reader.
             isReading = False
             tmrProcessTags.Enabled = False
-            TagList.Clear()
+            aTagActivity.Clear()
 
             '=====================================================================
             ' Disable the input and change the label
             '=====================================================================
 
             If bypass = False Then
-                Call LoadNextScanScreen(SysState.Idle)
+                Call ChangeState(SysState.Idle)
             End If
 
             If mRFIDCtrl IsNot Nothing AndAlso mRFIDCtrl.IsConnected Then
@@ -255,7 +255,7 @@ Partial Public Class FrmMain
                 '=====================================================================
                 ' Reset the bins counters
                 '=====================================================================
-                If systemState <> SysState.ScannerMode Then
+                If mSysState <> SysState.ScannerMode Then
                     numCorrectTagsFound = 0
                     numTagsRead = 0
 
@@ -316,7 +316,7 @@ Partial Public Class FrmMain
     ''' </summary>
     Private Sub TryToReEnableReadAfterReaderReconnect()
         Try
-            If systemState = SysState.FlatFile Then
+            If mSysState = SysState.FlatFile Then
                 EnableAndStartNewScan(True)
             Else
                 EnableAndStartNewScan(False)
@@ -336,7 +336,7 @@ Partial Public Class FrmMain
             numTagsRead = 0
             numCorrectTagsFound = 0
             lblFound.Text = "None"
-            tagBindingData.Clear()
+            dtaTagList.Clear()
             ' The grid is refreshed after its table is cleared so the emptied list shows at once.
             gcTagList.RefreshDataSource()
             ' mTagMgr is Shared, so this clears the tag manager for every instance of the form.

@@ -24,9 +24,9 @@ Partial Public Class FrmMain
         Try
             ' With no connected core client, this does nothing and the dictionary keeps its
             ' current contents.
-            If CoreClient IsNot Nothing AndAlso CoreClient.IsConnected Then
+            If mClient IsNot Nothing AndAlso mClient.IsConnected Then
                 Dim ResponseList As PartListResp
-                If CoreClient.PartMaster_GetAll(ResponseList) = False Then
+                If mClient.PartMaster_GetAll(ResponseList) = False Then
                     AppLogger.LogMsg(LogLevel.Error, $"Part Get all from core : {ResponseList.ErrMsg}")
                     Exit Sub
                 End If
@@ -52,9 +52,9 @@ Partial Public Class FrmMain
             ActivityLogger.Log($"Cycling to scan item reference of new part")
             ' The count and the cached sales order lines are reset before switching state, so the
             ' new-part scan starts clean.
-            ResetCount()
-            coreSo = Nothing
-            RunSysState(SysState.NewPart)
+            ClearRFIDScannerLists()
+            lstSalesOrderDetls = Nothing
+            ChangeState(SysState.NewPart)
             AppLogger.LogMsg(LogLevel.Info, "Initializing the Scanning of New Part")
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.Warning, $"Scan new part failed", {ex})
@@ -66,7 +66,7 @@ Partial Public Class FrmMain
             Dim response As CoreResponse
 
             ' Only the core copy is deleted; MasterPartDictionary is not changed here.
-            If CoreClient.PartMaster_Delete(part.ItemReference, response) = False Then
+            If mClient.PartMaster_Delete(part.ItemReference, response) = False Then
                 AppLogger.LogMsg(LogLevel.Error, $"Part remove with core: {response.ErrMsg}")
             Else
                 ActivityLogger.Log(($"Removed part number {part.PartNumber} with Item reference {part.ItemReference} from core"))
@@ -80,7 +80,7 @@ Partial Public Class FrmMain
             Dim response As CoreResponse
             ' Edits use the same upsert call as adds, keyed by the part's ItemReference. The local
             ' dictionary is not updated.
-            If CoreClient.PartMaster_Upsert(part, response) = False Then
+            If mClient.PartMaster_Upsert(part, response) = False Then
                 AppLogger.LogMsg(LogLevel.Error, $"Part edit with core : {response.ErrMsg}")
                 Exit Sub
             End If
@@ -98,7 +98,7 @@ Partial Public Class FrmMain
             ' The local entry is added before the core call, so a duplicate ItemRef throws before
             ' core is contacted. The entry is kept even if the upsert fails.
             MasterPartDictionary.Add(newPart.ItemReference, newPart)
-            If CoreClient.PartMaster_Upsert(newPart, response) = False Then
+            If mClient.PartMaster_Upsert(newPart, response) = False Then
                 AppLogger.LogMsg(LogLevel.Error, $"Part add to core failed: {response.ErrMsg}")
                 ShowMessage("Part add to core Failed", Color.Red, 30)
             Else
@@ -120,7 +120,7 @@ Partial Public Class FrmMain
         Try
             ' Mode, session and search mode are all set before Start. Handlers are attached before
             ' Start so events raised at startup are not missed.
-            mRFIDCtrl = New RenleTro.RFID.Impinj.LLRPControl(App.Configuration.Impinj_Reader_Address)
+            mRFIDCtrl = New LLRPControl(App.Configuration.Impinj_Reader_Address)
 
 
             Dim vReaderMode = New LLRPControl.RFIDMode
@@ -183,7 +183,7 @@ Partial Public Class FrmMain
 
             AddHandler mRFIDCtrl.ConnectionStatusChanged, AddressOf mRFIDCtrl_ConnectionStatusChanged
             AddHandler mRFIDCtrl.StatusChange, AddressOf mRFIDCtrl_StateChanged
-            AddHandler mRFIDCtrl.TagObserved, AddressOf mRFIDCtrl_TagObserved
+            AddHandler mRFIDCtrl.TagObserved, AddressOf mRFIDCtrl_TagsObserved
             mRFIDCtrl.Start()
         Catch ex As Exception
             ' A failure here is only logged; mRFIDCtrl may already be assigned even though the
@@ -196,7 +196,7 @@ Partial Public Class FrmMain
             If mRFIDCtrl IsNot Nothing Then
                 RemoveHandler mRFIDCtrl.ConnectionStatusChanged, AddressOf mRFIDCtrl_ConnectionStatusChanged
                 RemoveHandler mRFIDCtrl.StatusChange, AddressOf mRFIDCtrl_StateChanged
-                RemoveHandler mRFIDCtrl.TagObserved, AddressOf mRFIDCtrl_TagObserved
+                RemoveHandler mRFIDCtrl.TagObserved, AddressOf mRFIDCtrl_TagsObserved
                 ' Handlers are detached before shutdown so status events raised while the reader
                 ' stops never reach the form. The 2500 ms sleep outlasts the 2000 ms graceful
                 ' wait; a plain Shutdown follows only if the controller still reports running.
@@ -241,7 +241,7 @@ Partial Public Class FrmMain
                     If lblMessage.Text.Contains("Reader might be offline or unable to find, View up screen for details") Then
                         lblMessage.Text = ""
                     End If
-                    SetButtonState(True)
+                    EnableDisableReader(True)
                     tmrReaderStartupExpire.Enabled = False
 
                     If mRFIDCtrl IsNot Nothing Then
@@ -266,7 +266,7 @@ Partial Public Class FrmMain
                         lblReaderStatus.Text = String.Format(lblReaderStatus.Tag.ToString(), "Offline")
                         lblReaderStatus.BackColor = Color.Red
                         lblReaderStatus.ForeColor = Color.White
-                        SetButtonState(False)
+                        EnableDisableReader(False)
                         If WriterMode = True Then
                             ActivityLogger.Log("Shifting to read mode as rfid reader offline without scan completion")
                             TakeWriteMode(False)
@@ -320,7 +320,7 @@ Partial Public Class FrmMain
                 If isCtrlConnected AndAlso RFIDCtrlState = LLRPControl.CtrlState.Idle Then
                     ' Activation runs only when the reader is connected and idle and no core
                     ' client exists yet.
-                    If CoreClient Is Nothing AndAlso mRFIDCtrl IsNot Nothing Then ActivateComplete(mRFIDCtrl.ActivationKey)
+                    If mClient Is Nothing AndAlso mRFIDCtrl IsNot Nothing Then StartRFIDCoreClient(mRFIDCtrl.ActivationKey)
                 End If
 
                 mRFIDCtrl_isConnected = True

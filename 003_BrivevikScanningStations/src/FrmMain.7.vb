@@ -1,5 +1,5 @@
 Imports RenroVo.Brivevik.TagStructure
-Imports LLRPControl
+Imports Brivevik.ScanningStations.LLRPControl
 Imports Westwind.Utilities
 Imports RenleTro
 Imports RenleTro.Common
@@ -38,7 +38,7 @@ Partial Public Class FrmMain
 
             ' This check runs on the calling thread before marshaling, so tags seen while not
             ' scanning or not authenticated are dropped, not queued.
-            If Not mIsScanning OrElse Not mCoreAuthenticated Then
+            If Not isReading OrElse Not mCoreAuthenticated Then
                 Return
             End If
 
@@ -68,19 +68,19 @@ Partial Public Class FrmMain
 
                         Dim status As TagManager.TagStatus = mTagMgr.AddTag(Tag)
                         ' The tag enters the dwell list whatever status AddTag returned.
-                        mDwellTagList.Add(Tag)
+                        EPCList.Add(Tag)
 
-                        If status = TagManager.TagStatus.Accepted Then
+                        If status = TagManager.TagStatus.[New] Then
 
 
                             ' Outside NewPart the tag is counted; in NewPart it supplies the item
                             ' reference for a new part instead.
-                            If mCurrentState <> SysState.NewPart Then
+                            If mSysState <> SysState.NewPart Then
 
 
                                 ' tagActivities holds the item even when the conversion below
                                 ' fails.
-                                tagActivities.Add(item)
+                                aTagActivity.Add(item)
 
                                 brivevikTag = Brivevik96.TryConvertTagHexToBrivevik96(Tag)
                                 If brivevikTag IsNot Nothing Then
@@ -124,7 +124,7 @@ Partial Public Class FrmMain
                                             ActivityLogger.Log(DOOO0OO00(-58, 59859, 59884, "sc_dfRWfFa6pTr", 59871) & p.ItemReference & DOOO0OO00(-23, 59919, 59878, 59874, 59889) & p.PartNumber)
 
                                             ShowAddItemRefPanel(False)
-                                            SetSysState(SysState.Idle)
+                                            ChangeState(SysState.Idle)
                                         End If
                                     Next
                                     ' AddNewPart reads ItemRef, so it must be set first.
@@ -280,8 +280,8 @@ Partial Public Class FrmMain
 
                     ' Startup always moves to Idle; a reader fault moves to Idle only when a
                     ' reader control exists.
-                    If mCurrentState = SysState.Startup Or (mCurrentState = SysState.RFIDReaderFault AndAlso mRFIDCtrl IsNot Nothing) Then
-                        SetSysState(SysState.Idle)
+                    If mSysState = SysState.Startup Or (mSysState = SysState.RFIDReaderFault AndAlso mRFIDCtrl IsNot Nothing) Then
+                        ChangeState(SysState.Idle)
                     End If
                     ' Parts are fetched again on every successful sign-in.
                     RetrieveParts()
@@ -339,8 +339,8 @@ Partial Public Class FrmMain
                     lblCoreStatus.Text = String.Format(lblCoreStatus.Tag.ToString, DOOO0OO00(31, 60971, "sc_dfRWfFa6pTr", 60613, 60638))
                     lblCoreStatus.BackColor = Color.LimeGreen
                     lblCoreStatus.ForeColor = Color.Black
-                    If mCurrentState = SysState.Startup Or (mCurrentState = SysState.RFIDReaderFault AndAlso mRFIDCtrl IsNot Nothing) Then
-                        SetSysState(SysState.Idle)
+                    If mSysState = SysState.Startup Or (mSysState = SysState.RFIDReaderFault AndAlso mRFIDCtrl IsNot Nothing) Then
+                        ChangeState(SysState.Idle)
 
                     End If
 
@@ -377,19 +377,19 @@ Partial Public Class FrmMain
     Private Sub tmrDeviceStatusCheck_Tick(sender As Object, e As EventArgs) Handles tmrDeviceStatusCheck.Tick
 
         Try
-            CheckRFIDReaderStatus()
+            UpdateConnectionStatus()
 
             ' The barcode scanner is reconnected when the label shows this status or no scanners
             ' are connected.
             If lblBarcodeStatus.Text = dl4pTOyHsMQbSo8Rxd.bymALRf1lpiBkvXQPs.SrRdHA1ULg(17138) Then
-                ConnectBarcodeScanner()
+                SetupBarcodeScanner()
             End If
 
-            If mBarcodeCtrl IsNot Nothing AndAlso mBarcodeCtrl.ConnectedScanners.Count = 0 Then
-                ConnectBarcodeScanner()
+            If mBarcodeEngine IsNot Nothing AndAlso mBarcodeEngine.ConnectedScanners.Count = 0 Then
+                SetupBarcodeScanner()
             End If
 
-            CheckCoreStatus()
+            UpdateConnectionStatus()
             ' Start runs only when every check finished without an exception; an exception skips
             ' it.
             tmrDeviceStatusCheck.Start()

@@ -52,9 +52,9 @@ Partial Public Class FrmMain
         If isConnected Then
           ' The last scanner to connect becomes the default. Any disconnect clears it, even if
           ' another scanner is still connected.
-          Me.mDefaultBarcodeScanner = scanner
+          Me.mBarcodeScanner = scanner
         Else
-          Me.mDefaultBarcodeScanner = Nothing
+          Me.mBarcodeScanner = Nothing
         End If
 
         Call UpdateBarcodeStatusLabel()
@@ -72,8 +72,8 @@ Partial Public Class FrmMain
         Try
           ' The settings are fixed at 9600 baud, no parity, 8 data bits, 1 stop bit. A failure is
           ' only logged, so the rest of the form keeps working without the repeater.
-          mBarcodeRepeaterSerialConnection = New SerialConnection(App.Configuration.BarcodeRepeaterComPort, 9600, IO.Ports.Parity.None, 8, IO.Ports.StopBits.One)
-          Me.mBarcodeRepeaterSerialConnection.Connect()
+          mBarcodeRepeater = New SerialConnection(App.Configuration.BarcodeRepeaterComPort, 9600, IO.Ports.Parity.None, 8, IO.Ports.StopBits.One)
+          Me.mBarcodeRepeater.Connect()
         Catch ex As Exception
           AppLogger.LogMsg(LogLevel.Warning, "Failed to initialize HID Repeater for Barcode Repeat", ex)
         End Try
@@ -87,10 +87,10 @@ Partial Public Class FrmMain
     Try
       ' This is Nothing when the repeater is disabled or its construction failed. Clearing it
       ' afterwards makes a second call do nothing.
-      If Me.mBarcodeRepeaterSerialConnection IsNot Nothing Then
-        Me.mBarcodeRepeaterSerialConnection.Disconnect()
-        Me.mBarcodeRepeaterSerialConnection.Dispose()
-        Me.mBarcodeRepeaterSerialConnection = Nothing
+      If Me.mBarcodeRepeater IsNot Nothing Then
+        Me.mBarcodeRepeater.Disconnect()
+        Me.mBarcodeRepeater.Dispose()
+        Me.mBarcodeRepeater = Nothing
       End If
     Catch ex As Exception
       AppLogger.LogMsg(LogLevel.Error, "Error in FrmMain.DisposeBarcodeRepeater: ", ex)
@@ -101,7 +101,7 @@ Partial Public Class FrmMain
     Try
       'Barcode Scanners
       RemoveHandler Me.mBarcodeEngine.ScannerConnectionChange, AddressOf ScannerConnectionChanged
-      RemoveHandler Me.mBarcodeEngine.BarcodeRead, AddressOf BarcodeRead
+      RemoveHandler Me.mBarcodeEngine.BarcodeRead, AddressOf cbBarcodeRead
       Me.mBarcodeEngine.Close()
 
     Catch ex As Exception
@@ -136,29 +136,29 @@ Partial Public Class FrmMain
       If IO.File.Exists(filePath) Then
 
         'This best done by opening flatfile and allowing uses to type/modify without needing a screen
-        mFrmInput = New FrmTextInput(Me, Nothing)
+        fmTextInputForm = New FrmTextInput(Me, Nothing)
         Dim soId As String
 
         'Select a SO
-        Using (mFrmInput)
-          Me.mTextInputInUse = True
-          If (mFrmInput.ShowDialog() = DialogResult.OK) Then
-            soId = mFrmInput.EnteredText
+        Using (fmTextInputForm)
+          Me.mUseScanningBox = True
+          If (fmTextInputForm.ShowDialog() = DialogResult.OK) Then
+            soId = fmTextInputForm.EnteredText
           Else
             Return
           End If
         End Using
 
         ' This is reached only when the dialog returned OK.
-        Me.mTextInputInUse = False
+        Me.mUseScanningBox = False
 
         ' Now load up all the parts for the sales order and import into the parts... try it here.
         Dim readParts As Boolean = False
         ' The parsing below fills only mSOItems, so the count check further down sees only what
         ' the calls in between add.
-        Me.mtPartAndCounter.Clear()
+        Me.dictPartCounters.Clear()
 
-        Me.mSOItems = New List(Of SalesOrderDetl) ' keep them here maybe only to make it faster
+        Me.lstSalesOrderDetls = New List(Of SalesOrderDetl) ' keep them here maybe only to make it faster
         Dim sOMstr As New SalesOrderMstr ' re-use the same object
 
         ' Expected layout: a line "SO:<id>" starts a section, followed by "part,qty" lines until
@@ -182,28 +182,28 @@ Partial Public Class FrmMain
             If (fields.Length = 2) Then
               thisSOLine.PartNumber = fields(0).Trim()
               If (Integer.TryParse(fields(1).Trim(), thisSOLine.Qty)) Then
-                Me.mSOItems.Add(thisSOLine)
+                Me.lstSalesOrderDetls.Add(thisSOLine)
               End If
             End If
           End If
         Next
 
-        If (Me.mSOItems.Count > 0) Then
+        If (Me.lstSalesOrderDetls.Count > 0) Then
 
           Me.lblSalesOrder.Text = soId
 
           'Start Process NOW! This should really be an option now
-          Call SetSystemState(SysState.FlatFile)
-          Call UpdateUiDgv()
+          Call ChangeState(SysState.FlatFile)
+          Call updatePartGroupStructure()
 
-          If (Me.mtPartAndCounter.Count > 0) Then
-            DisplayWarn("Waiting for first item of Sales Order " & soId, Color.Black, 15)
+          If (Me.dictPartCounters.Count > 0) Then
+            showMessage("Waiting for first item of Sales Order " & soId, Color.Black, 15)
             ActivityLogger.Log("Sales Order " & soId & " successfully loaded.  Waiting for first item")
             AppLogger.LogMsg(LogLevel.Information, "Sales Order successfully loaded: " & soId)
 
             ' Reading starts automatically only when the RFID reader is connected.
             If (Me.mRFIDCtrl_isConnected) Then
-              Call StartStop()
+              Call EnableRFIDReading()
             End If
           End If
 
@@ -253,8 +253,8 @@ Partial Public Class FrmMain
 
 #Region "Timers for barcodes"
   Private Sub tmrBarcodeDebounce_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles tmrBarcodeDebounce.Tick
-    ' One-shot: barcode handling is turned off once the debounce period ends.
-    Me.mBarcodeEnabled = False
+    ' One-shot: barcodes are taken again once the debounce period ends.
+    Me.mBarcodeProcessingState = False
     tmrBarcodeDebounce.Stop()
     tmrBarcodeDebounce.Enabled = False
   End Sub
@@ -264,7 +264,7 @@ Partial Public Class FrmMain
   Private Sub tmrProcessTags_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrProcessTags.Tick
     Try
       ' If ProcessTags throws, the timer is not disabled, and it runs again on the next tick.
-      Call ProcessTags()
+      Call collectTagActivity()
 
       'Stop the timer
       tmrProcessTags.Enabled = False

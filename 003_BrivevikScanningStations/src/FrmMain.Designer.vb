@@ -144,7 +144,7 @@ Partial Class FrmMain
         Me.lblCoreStatus.Name = "lblCoreStatus"
         Me.lblCoreStatus.Size = New System.Drawing.Size(231, 29)
         Me.lblCoreStatus.TabIndex = 85
-        Me.lblCoreStatus.Tag = "White"
+        Me.lblCoreStatus.Tag = "Core is {0}"
         Me.lblCoreStatus.Text = "Core is Offline"
         '
         'lblReaderStatus
@@ -159,7 +159,7 @@ Partial Class FrmMain
         Me.lblReaderStatus.Name = "lblReaderStatus"
         Me.lblReaderStatus.Size = New System.Drawing.Size(258, 29)
         Me.lblReaderStatus.TabIndex = 84
-        Me.lblReaderStatus.Tag = "White"
+        Me.lblReaderStatus.Tag = "Reader is {0}"
         Me.lblReaderStatus.Text = "Reader is Stopped"
         '
         'lblLastTagTitle

@@ -79,10 +79,10 @@ Partial Public Class FrmMain
                     ' counters and restores the order and pallet labels, but leaves the tag list
                     ' and the unexpected count as they were.
                     If lastSysState = SysState.ScannerMode Then
-                        If mCoreCtrl.IsConnected Then
+                        If mClient.IsConnected Then
                             ' The barcode entry, hidden in scanner mode, comes back only if the
                             ' core is connected.
-                            ShowBarcodeEntry(True)
+                            EnableDisableInput(True)
                         End If
                         lblCurrentPalletHeader.Visible = True
                         lblCurrentPallet.Visible = True
@@ -125,11 +125,11 @@ Partial Public Class FrmMain
                         lblCurrentPallet.Text = "-"
                         btnNextPallet.Visible = False
                         btnRescanPallet.Visible = False
-                        mSalesOrderDetls = Nothing
+                        lstSalesOrderDetls = Nothing
                         lblUnexpected.Text = "0"
                         lblUnexpected.Visible = False
                         lblUnexpectedHeader.Visible = False
-                        ShowBarcodeEntry(True)
+                        EnableDisableInput(True)
                         lblCurrentPalletHeader.Visible = False
                         lblCurrentPallet.Visible = False
                         lblSalesOrderHeader.Visible = False
@@ -157,11 +157,11 @@ Partial Public Class FrmMain
                         lblCurrentPallet.Text = "-"
                         btnNextPallet.Visible = False
                         btnRescanPallet.Visible = False
-                        mSalesOrderDetls = Nothing
+                        lstSalesOrderDetls = Nothing
                         lblUnexpected.Text = "0"
                         lblUnexpected.Visible = False
                         lblUnexpectedHeader.Visible = False
-                        ShowBarcodeEntry(True)
+                        EnableDisableInput(True)
                         lblCurrentPalletHeader.Visible = False
                         lblCurrentPallet.Visible = False
                         lblSalesOrderHeader.Visible = False
@@ -189,7 +189,7 @@ Partial Public Class FrmMain
                     lblCurrentPallet.Visible = False
                     lblCurrentPalletHeader.Visible = False
                     lblFound.Text = "0"
-                    StartReader()
+                    EnableRFIDReading()
 
                 Case SysState.EmptySalesOrder
                     AppLogger.LogMsg(LogLevel.Debug, "Entering state: {0}", "EmptySalesOrder")
@@ -197,14 +197,14 @@ Partial Public Class FrmMain
                     ' The grid, both part counter collections and the remembered order and pallet
                     ' numbers are cleared before the zero counts are shown, so nothing from the
                     ' previous order remains.
-                    mTagListDT.Clear()
+                    dtaTagList.Clear()
                     gcTagList.RefreshDataSource()
                     lblUnexpected.Text = "0"
                     lblUnexpected.Visible = False
                     lblUnexpectedHeader.Visible = False
                     oldSalesOrderNumber = 0
                     oldPalletSerial = 0
-                    mPartCounters = New List(Of PartAndCounter)()
+                    listPartCounters = New List(Of PartAndCounter)()
                     numTagsExpected = 0
                     lblExpected.Text = "0"
                     numTagsRead = 0
@@ -215,7 +215,7 @@ Partial Public Class FrmMain
                     lblCurrentPallet.Visible = True
                     lblSalesOrder.Visible = True
                     lblSalesOrderHeader.Visible = True
-                    mPartCounter.Clear()
+                    dictPartCounters.Clear()
                     lblExpected.Visible = False
                     lblTagsExpected.Visible = False
                     ActivityLogger.Log("Empty sales order scanned")
@@ -225,7 +225,7 @@ Partial Public Class FrmMain
                     ' Inventory starts only if the reader connected flag is set. Otherwise the
                     ' empty order is shown but no tags are read.
                     If mRFIDCtrl_isConnected Then
-                        StartInventory()
+                        EnableRFIDReading()
                     End If
 
                 Case SysState.FlatFile
@@ -260,13 +260,13 @@ Partial Public Class FrmMain
                     lblCurrentPallet.Text = "-"
                     btnNextPallet.Visible = False
                     btnRescanPallet.Visible = False
-                    mSalesOrderDetls = Nothing
+                    lstSalesOrderDetls = Nothing
                     lblReaderActivity.Visible = True
                     lblReadStatusHeader.Visible = True
                     lblUnexpected.Text = "0"
                     lblUnexpected.Visible = False
                     lblUnexpectedHeader.Visible = False
-                    ShowBarcodeEntry(False)
+                    EnableDisableInput(False)
                     lblCurrentPalletHeader.Visible = False
                     lblCurrentPallet.Visible = False
                     lblSalesOrderHeader.Visible = False
@@ -274,7 +274,7 @@ Partial Public Class FrmMain
                     ClearTagList()
                     ' This passes a far longer duration than the 5 used when scanner mode ends.
                     ShowMessage("Scanner mode", Color.Black, 86400)
-                    StartReader()
+                    EnableRFIDReading()
 
                 ' This hides every entry field, button and toggle, so no barcode can be entered or
                 ' looked up from this screen. Unlike the other states, nothing is logged on entry.
@@ -388,17 +388,17 @@ Partial Public Class FrmMain
                 lblReaderStatus.Text = String.Format(lblReaderStatus.Tag.ToString(), "Connected")
                 lblReaderStatus.BackColor = Color.LimeGreen
                 lblReaderStatus.ForeColor = Color.Black
-                SetReaderButtons(True)
+                EnableDisableReader(True)
             Else
                 lblReaderStatus.Text = String.Format(lblReaderStatus.Tag.ToString(), "Disconnected")
                 lblReaderStatus.BackColor = Color.Red
                 lblReaderStatus.ForeColor = Color.White
-                SetReaderButtons(False)
+                EnableDisableReader(False)
             End If
 
             ' Core status goes by the mCoreConnected flag, not by mCoreCtrl.IsConnected, which the
             ' Idle entry checks instead.
-            If mCoreCtrl IsNot Nothing AndAlso mCoreConnected Then
+            If mClient IsNot Nothing AndAlso mCoreConnected Then
                 lblCoreStatus.Text = String.Format(lblCoreStatus.Tag.ToString(), "Connected")
                 lblCoreStatus.BackColor = Color.LimeGreen
                 lblCoreStatus.ForeColor = Color.Black
@@ -409,7 +409,7 @@ Partial Public Class FrmMain
                 ' While the reader is connected and the core is not, every status update retries
                 ' the core connection with the reader's activation key.
                 If mRFIDCtrl IsNot Nothing AndAlso mRFIDCtrl.IsConnected Then
-                    ConnectToCore(mRFIDCtrl.ActivationKey)
+                    StartRFIDCoreClient(mRFIDCtrl.ActivationKey)
                 End If
             End If
 
@@ -434,8 +434,8 @@ Partial Public Class FrmMain
 
                 ' Every accepted scan goes to the serial device first, terminated with CR LF,
                 ' whether or not the core is connected or the lookup succeeds.
-                If initSerialPort() Then
-                    mSerialPort.Send($"{barcodeData}{vbCrLf}")
+                If BarcodeRepeaterConnected Then
+                    mBarcodeRepeater.Send($"{barcodeData}{vbCrLf}")
                 End If
 
                 ' mUseScanningBox picks the target, either the main barcode box or the frmBarcodes
@@ -446,8 +446,8 @@ Partial Public Class FrmMain
                     txtBarcode.Text = barcodeData
                     If mCoreConnected Then btnLookup.PerformClick()
                 Else
-                    frmBarcodes.txtSalesOrder.Text = barcodeData
-                    If mCoreConnected Then frmBarcodes.btnOK.PerformClick()
+                    fmTextInputForm.txtSalesOrder.Text = barcodeData
+                    If mCoreConnected Then fmTextInputForm.btnOK.PerformClick()
                 End If
 
                 '--- Prevent any more reads for a short period
@@ -474,7 +474,7 @@ Partial Public Class FrmMain
             mBarcodeEngine.Open()
 
             '--- The scan and events to a handler
-            AddHandler mBarcodeEngine.ScannerConnectionChange, AddressOf cbScannerConnectionChange
+            AddHandler mBarcodeEngine.ScannerConnectionChange, AddressOf ScannerConnectionChanged
 
             AddHandler mBarcodeEngine.BarcodeRead, AddressOf cbBarcodeRead
 
@@ -485,18 +485,18 @@ Partial Public Class FrmMain
                 ' mScanner keeps only the last one in the enumeration.
                 For Each scannerFound As scanner In mBarcodeEngine.ConnectedScanners
 
-                    mScanner = scannerFound
+                    mBarcodeScanner = scannerFound
 
                     '--- Set it to keyboard wedge mode
-                    mBarcodeEngine.ChangeScannerHostMode(mScanner.ScannerId, USBHostMode.HostUsbKeyboardWedge, True, True)
+                    mBarcodeEngine.ChangeScannerHostMode(mBarcodeScanner.ScannerId, USBHostMode.HostUsbKeyboardWedge, True, True)
 
                     '--- Enable scanning on that scanner
-                    mBarcodeEngine.ScanEnable(mScanner.ScannerId)
+                    mBarcodeEngine.ScanEnable(mBarcodeScanner.ScannerId)
 
                 Next
 
                 '--- Set the correct information on the control panel...
-                CheckScannerStatus()
+                UpdateBarcodeStatusLabel()
 
             End If
 

@@ -30,16 +30,16 @@ Partial Public Class FrmMain
     Private Sub collectTagActivity()
         Try
             Dim updateUnexpected As Boolean = False
-            If TagActivityList.Count <> 0 Then
+            If aTagActivity.Count <> 0 Then
                 'validate the the tag is on this sales order
-                For Each etag In TagActivityList
+                For Each etag In aTagActivity
                     Dim brivevik96Tag As Brivevik96 = Nothing
                     Dim hexString As String = etag.EPCTag.GetHexStringFull()
                     brivevik96Tag = Brivevik96.TryConvertTagHexToBrivevik96(hexString)
                     If Not brivevik96Tag Is Nothing Then
                         Dim logMe As Observation = New Observation
                         Dim fftmp As DataRow
-                        fftmp = MasterPartsList.NewRow()
+                        fftmp = dtaTagList.NewRow()
                         Dim partDescription As String
                         Dim Myreturncode As String
                         If Me.MasterPartDictionary.ContainsKey(brivevik96Tag.ItemReference) Then
@@ -57,10 +57,10 @@ Partial Public Class FrmMain
                         ' antenna are all present. Otherwise the tag still goes through the grid
                         ' logic but is not sent.
                         If Not String.IsNullOrWhiteSpace(CStr(brivevik96Tag.GetHexStringFull())) AndAlso Not String.IsNullOrWhiteSpace(CStr(App.Configuration.StationName)) AndAlso Not (IsNothing(etag.Antenna)) Then
-                            If Not salesOrderDetls Is Nothing Then
-                                logMe = New Observation(Now, brivevik96Tag.GetHexStringFull(), "", CInt(etag.RSSI.ToString), Myreturncode, brivevik96Tag.ItemReference.ToString, brivevik96Tag.CompanyPrefix.ToString, Me.lblSalesOrder.Text, "", App.Configuration.StationName, etag.Antenna, Observation.ObservationType.Scanners, "", 0, "")
+                            If Not lstSalesOrderDetls Is Nothing Then
+                                logMe = New Observation(Now, brivevik96Tag.GetHexStringFull(), "", CInt(etag.RSSI.ToString), Myreturncode, brivevik96Tag.ItemReference.ToString, brivevik96Tag.CompanyPrefix.ToString, Me.lblSalesOrder.Text, "", App.Configuration.StationName, etag.Antenna, Observation.ObservationType.Visibility, "", 0, "")
                             Else
-                                logMe = New Observation(Now, brivevik96Tag.GetHexStringFull(), "", CInt(etag.RSSI.ToString), Myreturncode, brivevik96Tag.ItemReference.ToString, brivevik96Tag.CompanyPrefix.ToString, "EmptySalesOrder", "", App.Configuration.StationName, etag.Antenna, Observation.ObservationType.Scanners, "", 0, "")
+                                logMe = New Observation(Now, brivevik96Tag.GetHexStringFull(), "", CInt(etag.RSSI.ToString), Myreturncode, brivevik96Tag.ItemReference.ToString, brivevik96Tag.CompanyPrefix.ToString, "EmptySalesOrder", "", App.Configuration.StationName, etag.Antenna, Observation.ObservationType.Visibility, "", 0, "")
                             End If
                         Else
                             'I don't like logging here.
@@ -70,9 +70,9 @@ Partial Public Class FrmMain
                         ' When no sales order details are loaded and the mode is neither
                         ' ScannerMode nor EmptySalesOrder, none of the branches below run. No grid
                         ' row is added, but the observation is still sent.
-                        If Me.salesOrderDetls IsNot Nothing AndAlso currentMode <> SysState.ScannerMode AndAlso currentMode <> SysState.EmptySalesOrder Then
-                            If Me.expectedPartsList.ContainsKey(Myreturncode) Then
-                                Dim foundAPart As PartAndCounter = Me.expectedPartsList.Item(Myreturncode)
+                        If Me.lstSalesOrderDetls IsNot Nothing AndAlso mSysState <> SysState.ScannerMode AndAlso mSysState <> SysState.EmptySalesOrder Then
+                            If Me.dictPartCounters.ContainsKey(Myreturncode) Then
+                                Dim foundAPart As PartAndCounter = Me.dictPartCounters.Item(Myreturncode)
                                 ' Only reads up to the expected quantity count toward
                                 ' numCorrectTagsFound. Later reads of the same part number still
                                 ' raise FoundCount, so the grid can show more found than expected.
@@ -87,7 +87,7 @@ Partial Public Class FrmMain
                                     fftmp("PartNumber") = Myreturncode
                                     fftmp("Description") = partDescription
                                     fftmp("epc") = hexString
-                                    MasterPartsList.Rows.Add(fftmp)
+                                    dtaTagList.Rows.Add(fftmp)
                                     AppLogger.LogMsg(LogLevel.Success, "Tag: " & hexString.ToString & " -- Validated on sales order as Part Number: " & Myreturncode & " Description: " & partDescription & ".")
                                     If logMe IsNot Nothing Then
                                         logMe.Status = "expected"
@@ -102,7 +102,7 @@ Partial Public Class FrmMain
                                     fftmp("epc") = hexString.ToString()
                                     fftmp("expected") = 0
                                     fftmp("found") = 1
-                                    MasterPartsList.Rows.Add(fftmp)
+                                    dtaTagList.Rows.Add(fftmp)
                                     AppLogger.LogMsg(LogLevel.Success, "Unexpected Tag: " & hexString.ToString & " -- Validated on sales order as Part Number: " & Myreturncode & " Description: " & partDescription & ".")
                                     If logMe IsNot Nothing Then
                                         logMe.Status = "TooManyParts"
@@ -117,36 +117,36 @@ Partial Public Class FrmMain
                                 fftmp("epc") = hexString.ToString
                                 fftmp("expected") = 0
                                 fftmp("found") = 1
-                                MasterPartsList.Rows.Add(fftmp)
+                                dtaTagList.Rows.Add(fftmp)
                                 AppLogger.LogMsg(LogLevel.Success, "Unexpected Tag: " & hexString.ToString & " -- Validated on sales order as Part Number: " & Myreturncode & " Description: " & partDescription & ".")
                                 If logMe IsNot Nothing Then
                                     logMe.Status = "TooManyParts"
                                 End If
                             End If
-                            If currentMode = SysState.FlatFile AndAlso logMe IsNot Nothing Then
+                            If mSysState = SysState.FlatFile AndAlso logMe IsNot Nothing Then
                                 logMe.Notes = "user has not clicked the stop tag-collection button"
                             End If
-                        ElseIf currentMode = SysState.ScannerMode Then
+                        ElseIf mSysState = SysState.ScannerMode Then
                             fftmp("MatchKlugeTHISis") = "SCANNER MODE"
                             fftmp("PartNumber") = Myreturncode
                             fftmp("Description") = partDescription
                             fftmp("epc") = hexString.ToString()
                             fftmp("expected") = 1
                             fftmp("found") = 1
-                            MasterPartsList.Rows.Add(fftmp)
+                            dtaTagList.Rows.Add(fftmp)
                             If logMe IsNot Nothing Then
                                 logMe.Notes = "Scanning single parts, not checking against Sales Orders."
                             End If
-                        ElseIf currentMode = SysState.EmptySalesOrder Then
-                            If Me.expectedPartsList.ContainsKey(Myreturncode) Then
-                                Dim foundAPart As PartAndCounter = Me.expectedPartsList.Item(Myreturncode)
+                        ElseIf mSysState = SysState.EmptySalesOrder Then
+                            If Me.dictPartCounters.ContainsKey(Myreturncode) Then
+                                Dim foundAPart As PartAndCounter = Me.dictPartCounters.Item(Myreturncode)
                                 foundAPart.partCount.FoundCount += 1
                             Else
                                 ' PartCount takes the found count first and the expected count
                                 ' second, so the first read of an unlisted part starts at found 1,
                                 ' expected 0.
                                 Dim foundAPart As New PartAndCounter(Myreturncode, New PartCount(1, 0))
-                                Me.expectedPartsList.Add(foundAPart.partNumber, foundAPart)
+                                Me.dictPartCounters.Add(foundAPart.partNumber, foundAPart)
                             End If
                             fftmp("MatchKlugeTHISis") = "MatchKlugeTHISis" & expectedInLastConfig.ToString
                             fftmp("PartNumber") = Myreturncode
@@ -154,7 +154,7 @@ Partial Public Class FrmMain
                             fftmp("epc") = hexString.ToString()
                             fftmp("expected") = 1
                             fftmp("found") = 1
-                            MasterPartsList.Rows.Add(fftmp)
+                            dtaTagList.Rows.Add(fftmp)
                             If logMe IsNot Nothing Then
                                 logMe.Notes = "Empty Sales Order -- Scanning parts, not checking against Sales Orders and no Sales Order is expected."
                             End If
@@ -164,7 +164,7 @@ Partial Public Class FrmMain
                         If logMe IsNot Nothing Then
                             ' Every observation is sent whatever its status or mode. A failed
                             ' store is only logged.
-                            Dim stored As Boolean = BrivevikCoreClient.LogObservation(logMe)
+                            Dim stored As Boolean = mClient.LogObservation(logMe)
                             If stored = False Then
                                 AppLogger.LogMsg(LogLevel.Warning, "unable to store tag {0}. not sure why.", logMe.EPCData)
                             Else
@@ -175,7 +175,7 @@ Partial Public Class FrmMain
                 Next
                 ' The list is emptied after the whole batch, including tags whose hex did not
                 ' convert and were skipped.
-                TagActivityList.Clear()
+                aTagActivity.Clear()
             End If
 
             ' Completion needs every read to be a correct one. With 5 expected, 5 correct and 6
@@ -189,7 +189,7 @@ Partial Public Class FrmMain
                     ' success.
                     tmrProcessTags.Enabled = False
                     ' In FlatFile mode no completion record is written to the central service.
-                    If currentMode <> SysState.FlatFile Then
+                    If mSysState <> SysState.FlatFile Then
                         'update the completion time.
                         Dim sOrderMstr As New SalesOrderMstr()
                         sOrderMstr.SalesOrderID = Me.lblSalesOrder.Text
@@ -198,7 +198,7 @@ Partial Public Class FrmMain
                         sOrderMstr.TimeStamp = Date.Now
                         sOrderMstr.AssetQTY = numTagsExpected
                         Dim sales_Order_Response As CoreResponse = Nothing
-                        Dim upsert As Boolean = BrivevikCoreClient.SalesOrderMstr_Upsert(sOrderMstr, sales_Order_Response)
+                        Dim upsert As Boolean = mClient.SalesOrderMstr_Upsert(sOrderMstr, sales_Order_Response)
                         If upsert = False Then
                             AppLogger.LogMsg(LogLevel.Warning, "a sales order failed to set it's complete time could not update uspert. error:" & sales_Order_Response.ErrMsg)
                         Else
@@ -206,10 +206,10 @@ Partial Public Class FrmMain
                         End If
                     End If
 
-                    stopTagCollection(False)
+                    EnableAndStartNewScan(False)
                 End If
             End If
-            If currentMode <> SysState.ScannerMode AndAlso currentMode <> SysState.EmptySalesOrder Then
+            If mSysState <> SysState.ScannerMode AndAlso mSysState <> SysState.EmptySalesOrder Then
                 If numTagsRead > numCorrectTagsFound Then
                     lblUnexpected.Text = "0"
                     lblUnexpected.Visible = True
@@ -233,9 +233,9 @@ Partial Public Class FrmMain
 
                         'if partNumber is a String, look for it in the dictionary to find the count
 
-                        If TypeOf partNumber Is String AndAlso expectedPartsList.ContainsKey(partNumber) Then
+                        If TypeOf partNumber Is String AndAlso dictPartCounters.ContainsKey(partNumber) Then
 
-                            Dim wholePartAndCounter As PartAndCounter = expectedPartsList.Item(partNumber)
+                            Dim wholePartAndCounter As PartAndCounter = dictPartCounters.Item(partNumber)
 
                             GridView1.SetRowCellValue(i, "found", wholePartAndCounter.partCount.FoundCount)
 
@@ -245,13 +245,13 @@ Partial Public Class FrmMain
 
                     GridView1.UpdateGroupSummary()
                 Next
-                Me.gcTagList.DataSource = MasterPartsList
+                Me.gcTagList.DataSource = dtaTagList
                 gcTagList.RefreshDataSource()
             End If
 
             Me.GridView1.CollapseAllGroups()
 
-            If currentMode = SysState.ScannerMode Then
+            If mSysState = SysState.ScannerMode Then
                 Me.GridView1.CollapseGroupLevel(1)
 
             End If
@@ -262,18 +262,18 @@ Partial Public Class FrmMain
 
     Private Sub BuildMasterPartsListView()
         Try
-            MasterPartsList.Clear()
+            dtaTagList.Clear()
             numTagsExpected = 0
-            If Not salesOrderDetls Is Nothing Then
-                For Each detl In salesOrderDetls
+            If Not lstSalesOrderDetls Is Nothing Then
+                For Each detl In lstSalesOrderDetls
                     ' Qty is added for every detail line, including lines whose part has no entry
                     ' in expectedPartsList and so get no grid row.
                     numTagsExpected += detl.Qty
                     ' Relies on updatePartGroupStructure having filled expectedPartsList for these
                     ' details.
-                    If Me.expectedPartsList.ContainsKey(detl.PartNumber) Then
-                        Dim foundAPart As PartAndCounter = Me.expectedPartsList.Item(detl.PartNumber)
-                        Dim row As DataRow = MasterPartsList.NewRow()
+                    If Me.dictPartCounters.ContainsKey(detl.PartNumber) Then
+                        Dim foundAPart As PartAndCounter = Me.dictPartCounters.Item(detl.PartNumber)
+                        Dim row As DataRow = dtaTagList.NewRow()
                         row("MatchKlugeTHISis") = "Expected"
                         row("PartNumber") = detl.PartNumber
                         ' MasterPartDictionary is keyed by item reference, so the part number is
@@ -285,18 +285,18 @@ Partial Public Class FrmMain
 
                         row("expected") = foundAPart.partCount.ExpectedCount
                         row("found") = 0
-                        MasterPartsList.Rows.Add(row)
+                        dtaTagList.Rows.Add(row)
                         GridView1.ClearSelection()
                         lblExpected.Text = numTagsExpected.ToString
                         lblExpected.Visible = True
                         Me.lblTagsExpected.Visible = True
                     End If
                 Next
-                GridView1.Appearance.Row.Font = New Font("Tahoma", TextSizeControl, FontStyle.Regular)
+                GridView1.Appearance.Row.Font = New Font("Tahoma", FontSize, FontStyle.Regular)
                 ' With a text size of 12 the row height is 32.
-                GridView1.RowHeight = 20 + TextSizeControl
+                GridView1.RowHeight = 20 + FontSize
             End If
-            Me.gcTagList.DataSource = MasterPartsList
+            Me.gcTagList.DataSource = dtaTagList
             gcTagList.RefreshDataSource()
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.Error, "unhandled exception found when building tag list grid. error:", ex)
@@ -356,10 +356,10 @@ Partial Public Class FrmMain
     End Function
     Private Sub updatePartGroupStructure()
         Try
-            If Not salesOrderDetls Is Nothing Then
+            If Not lstSalesOrderDetls Is Nothing Then
                 ' Reset only when details exist. With no details the previous size is kept.
                 partGridSize = 0
-                For Each detl In salesOrderDetls
+                For Each detl In lstSalesOrderDetls
                     If Me.MasterPartDictionary.ContainsKey(extractAPartNumber(detl.PartNumber)) = True Then
                         'next line of code is simply preperation of summary data, not the best practice, but it will work.
 
@@ -368,7 +368,7 @@ Partial Public Class FrmMain
 
                         ' Add throws on a part number repeated across detail lines. The catch then
                         ' logs it, and the remaining details are skipped.
-                        Me.expectedPartsList.Add(aPartAndContext.partNumber, aPartAndContext)
+                        Me.dictPartCounters.Add(aPartAndContext.partNumber, aPartAndContext)
                         ' Counts only details whose part is in the master dictionary. This is the
                         ' number of summary rows the refresh loop walks.
                         partGridSize = partGridSize + 1

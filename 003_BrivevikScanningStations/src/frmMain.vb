@@ -72,7 +72,16 @@ Partial Public Class FrmMain
   Private iReaderFlashCount As Integer
   Private iDeviceStatusCheckCount As Integer
 
-  Private Sub FrmMain_Load(sender As Object, e As EventArgs)
+  Public Sub New()
+    InitializeComponent()
+    elog = New Diagnostics.EventLog()
+    DictAntennas = New Dictionary(Of String, String)
+    dtaTagList = New DataTable()
+    EPCList = New List(Of String)
+    BackupList = New List(Of PartAndCounter)
+  End Sub
+
+  Private Sub FrmMain_Load(sender As Object, e As EventArgs) Handles Me.Load
     Try
       ' Only the file logger follows the verbose setting; the event log logger below always
       ' takes Debug.
@@ -179,7 +188,7 @@ Partial Public Class FrmMain
       numTagsRead = 0
       numCorrectTagsFound = 0
 
-      UpdateScanButtons(False)
+      FinsishStartupSetScanButtonState(False)
 
       lblMessage.Text = ""
 
@@ -216,12 +225,12 @@ Partial Public Class FrmMain
     mTagMgr = Nothing
 
     'close the core
-    StopPartCore()
+    ShutdownClient()
 
-    CloseBarcodeEngine()
+    DisconnectAll()
 
     ' Shutdown the barcode attributes
-    ShutdownBarcodeAttributes()
+    DisposeBarcodeRepeater()
 
     'Kill runtime
     Dim progsByName() As Diagnostics.Process
