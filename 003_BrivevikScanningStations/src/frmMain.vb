@@ -144,6 +144,10 @@ Partial Public Class FrmMain
       dtaTagList.Columns.Add("Palletname", GetType(System.String))
       dtaTagList.Columns.Add("QtyExpected", GetType(System.Int32))
       dtaTagList.Columns.Add("QtyFound", GetType(System.Int32))
+      dtaTagList.Columns.Add("MatchKlugeTHISis", GetType(System.String))
+      dtaTagList.Columns.Add("expected", GetType(System.Int32))
+      dtaTagList.Columns.Add("found", GetType(System.Int32))
+      dtaTagList.Columns.Add("epc", GetType(System.String))
 
       ' The table's columns are added before it is bound, so the view sees all six fields when
       ' the lookups by field name below run.
