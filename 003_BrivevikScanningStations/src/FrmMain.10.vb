@@ -53,7 +53,7 @@ Partial Public Class FrmMain
     End Sub
 
     Private Sub FinsishStartupSetScanButtonState(Enabled As Boolean)
-        btnLookup.Enabled = Enabled
+        btnReset.Enabled = Enabled
     End Sub
 
     Private Sub RefreshGridView()

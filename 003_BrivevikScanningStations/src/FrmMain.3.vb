@@ -329,6 +329,7 @@ Partial Public Class FrmMain
             ElseIf rslt = Nothing Then
                 ActivityLogger.Log("Stop Reader Button Click")
                 AppLogger.LogMsg(LogLevel.TRACE_LEVEL, "Exit scanner mode")
+                If mSysState = SysState.ScannerMode Then EnableAndStartNewScan()
             End If
 
         Catch ex As Exception

@@ -1,0 +1,208 @@
+Imports System.Drawing
+Imports System.IO
+Imports System.Windows.Forms
+Imports Brivevik.ScanningStations
+Imports Xunit
+
+Namespace Brivevik.Tests
+
+    ''' <summary>
+    ''' Sales orders, tag reading, pallets, scanner mode and flat files, through FrmMain's own controls
+    ''' against the Core service stand-in's order SO-5001 (PN-1001 x1, PN-1002 x2).
+    ''' </summary>
+    Public Class OrderTests
+
+        Private Shared ReadOnly PN1001 As String = StationRig.Tag(100001, 1)
+        Private Shared ReadOnly PN1002a As String = StationRig.Tag(100002, 2)
+        Private Shared ReadOnly PN1002b As String = StationRig.Tag(100002, 3)
+        Private Shared ReadOnly PN1003 As String = StationRig.Tag(100003, 4)
+        Private Const FOREIGN_TAG As String = "30003074257BF7194E4000001A85"
+
+        Private Shared Function Lookup(Rig As StationRig, Order As String) As StationRig
+            Rig.WaitReady()
+            Rig.Form.txtBarcode.Text = Order
+            Rig.Form.btnLookup.PerformClick()
+            StationRig.Pump(500)
+            Return Rig
+        End Function
+
+        ''' <summary>The flat-file button is a picture box: its Click handler runs as a click runs it.</summary>
+        Private Shared Sub ClickFlatFile(Rig As StationRig)
+            GetType(FrmMain).GetMethod("btnFlatFile_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Rig.Form, {Rig.Form.btnFlatFile, EventArgs.Empty})
+        End Sub
+
+        Private Shared Function Found(Rig As StationRig, PartNumber As String) As Integer
+            Return CInt(Rig.Rows("Expected").First(Function(R) R("PartNumber").ToString() = PartNumber)("found"))
+        End Function
+
+        <Fact>
+        Public Sub OrderRead_ExpectedTagsCountOnceAndCompleteTheOrder()
+            Using Rig As StationRig = Lookup(New StationRig(), "SO-5001")
+                Assert.Equal(FrmMain.SysState.SalesOrder, Rig.State())
+                Assert.Equal({"PN-1001", "PN-1002"}, Rig.Rows("Expected").Select(Function(R) R("PartNumber").ToString()).ToArray())
+                Assert.Equal("3", Rig.Form.lblExpected.Text)
+                Assert.Equal("SO-5001", Rig.Form.lblSalesOrder.Text)
+                Assert.Equal("Reading...", Rig.Form.lblReaderActivity.Text)
+
+                Rig.SendTag(PN1001)
+                Rig.SendTag(PN1001)
+                Rig.SendTag(FOREIGN_TAG)
+                Assert.Equal("1", Rig.Form.lblFound.Text)
+                Assert.Equal(1, Found(Rig, "PN-1001"))
+
+                Rig.SendTag(PN1002a)
+                Rig.SendTag(PN1002b, 2)
+                Assert.Equal("Success", Rig.Form.lblMessage.Text)
+                Assert.Equal(2, Found(Rig, "PN-1002"))
+                Assert.Equal(FrmMain.SysState.Idle, Rig.State())
+                Assert.Equal("Not Reading", Rig.Form.lblReaderActivity.Text)
+                Assert.True(StationRig.WaitFor(Function() Rig.Core.Service.GetObservations().Count = 3))
+                Assert.All(Rig.Core.Service.GetObservations(), Sub(O) Assert.Equal("expected", O.Status))
+                Assert.Equal("complete", Rig.SalesOrderStatus("SO-5001"))
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub OrderRead_PartNotOnTheOrderAndOneTooMany_ShowUnexpected()
+            Using Rig As StationRig = Lookup(New StationRig(), "SO-5001")
+                Rig.SendTag(PN1003)
+                Assert.Equal("Unexpected tag in field", Rig.Form.lblMessage.Text.Trim())
+                Assert.True(Rig.Form.lblUnexpected.Visible)
+                Assert.Equal("1", Rig.Form.lblUnexpected.Text)
+
+                Rig.SendTag(PN1001)
+                Rig.SendTag(StationRig.Tag(100001, 9))
+                Assert.Equal("2", Rig.Form.lblUnexpected.Text)
+                Assert.Equal(2, Found(Rig, "PN-1001"))
+                Assert.Equal(FrmMain.SysState.SalesOrder, Rig.State())
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub Lookup_UnknownEmptyOrCoreDown_DoesNotStartAnOrder()
+            Dim Data As String = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CoreData.xml")).Replace("</CoreData>", "<SalesOrder SalesOrderID='SO-EMPTY' CustomerName='C' AssetQTY='0' Status='Open' /></CoreData>")
+            Using Rig As StationRig = Lookup(New StationRig(Data), "SO-UNKNOWN")
+                Assert.Equal(FrmMain.SysState.Idle, Rig.State())
+                Assert.Empty(Rig.Rows())
+
+                StationRig.Answer(DialogResult.Yes)
+                Lookup(Rig, "SO-EMPTY")
+                Assert.Equal(FrmMain.SysState.EmptySalesOrder, Rig.State())
+                Rig.SendTag(PN1003)
+                Assert.Single(Rig.Rows())
+
+                Rig.Core.Stop()
+                Assert.True(StationRig.WaitFor(Function() Rig.Form.lblCoreStatus.BackColor = Color.Red, 60000))
+                Rig.Form.txtBarcode.Text = "SO-5001"
+                Rig.Form.btnLookup.PerformClick()
+                Assert.Equal("Not connected to the server", Rig.Form.lblMessage.Text)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub Pallets_NextSnapshotsAndRescanRestoresAndRemovesThePalletsTags()
+            Using Rig As StationRig = Lookup(New StationRig(), "SO-5001")
+                Rig.SendTag(PN1002a)
+                StationRig.Answer(DialogResult.Yes)
+                Rig.Form.btnNextPallet.PerformClick()
+                Assert.Equal("2", Rig.Form.lblCurrentPallet.Text)
+
+                Rig.SendTag(PN1001)
+                Assert.Equal("2", Rig.Form.lblFound.Text)
+                StationRig.Answer(DialogResult.Yes)
+                Rig.Form.btnRescanPallet.PerformClick()
+                StationRig.Pump(500)
+                Assert.Equal("1", Rig.Form.lblFound.Text)
+                Assert.DoesNotContain(Rig.Rows(), Function(R) R("epc").ToString() = PN1001)
+                Assert.False(Rig.Field(Of TagManager)("mTagMgr").isTagInList(PN1001))
+                Assert.Equal(0, Rig.Field(Of Dictionary(Of String, PartAndCounter))("dictPartCounters")("PN-1001").partCount.FoundCount)
+
+                Rig.SendTag(PN1001)
+                Assert.Equal("2", Rig.Form.lblFound.Text)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ResetAndStop_ClearTheCountsRestartReadingAndReturnToIdle()
+            Using Rig As StationRig = Lookup(New StationRig(), "SO-5001")
+                Rig.SendTag(PN1003)
+                Rig.SendTag(PN1001)
+                Rig.Form.btnReset.PerformClick()
+                StationRig.Pump(500)
+                Assert.Equal(FrmMain.SysState.SalesOrder, Rig.State())
+                Assert.False(Rig.Form.lblUnexpected.Visible)
+                Assert.Equal(0, Found(Rig, "PN-1001"))
+                Assert.Empty(Rig.Field(Of List(Of LLRPControl.TagActivity))("aTagActivity"))
+
+                Rig.SendTag(PN1001)
+                Assert.Equal(1, Found(Rig, "PN-1001"))
+
+                Rig.Form.btnStopReader.PerformClick()
+                Assert.Equal(FrmMain.SysState.Idle, Rig.State())
+                Assert.Equal("Idle", Rig.Form.lblReaderActivity.Text)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ScannerMode_ListsEveryBrivevikTagAndTurningItOffReturnsToIdle()
+            Using Rig As New StationRig()
+                Rig.WaitReady()
+                StationRig.Answer(DialogResult.Yes)
+                Rig.Form.tsFreeScan.IsOn = True
+                StationRig.Pump(500)
+                Assert.Equal(FrmMain.SysState.ScannerMode, Rig.State())
+                Assert.False(Rig.Form.txtBarcode.Visible)
+
+                Rig.SendTag(PN1003)
+                Rig.SendTag(PN1001)
+                Rig.SendTag(FOREIGN_TAG)
+                Assert.Equal({PN1003, PN1001}, Rig.Rows("SCANNER MODE").Select(Function(R) R("epc").ToString()).ToArray())
+
+                Rig.Form.tsFreeScan.IsOn = False
+                StationRig.Pump(500)
+                Assert.Equal(FrmMain.SysState.Idle, Rig.State())
+                Assert.True(Rig.Form.txtBarcode.Visible)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub FlatFile_LoadsTheOrdersLinesOrSaysWhatIsMissing()
+            Dim Folder As String = Path.Combine(Path.GetTempPath(), "FlatFile." & Guid.NewGuid().ToString("N"))
+            Directory.CreateDirectory(Folder)
+            Dim FileName As String = "Export " & DateTime.Now.ToString("yyyy-MM-dd") & ".csv"
+            App.Configuration.EnableFlatFileReading = True
+            App.Configuration.FlatFileFilepath = Folder
+            Try
+                Using Rig As New StationRig()
+                    Rig.WaitReady()
+                    Dim Message As String = Nothing
+                    StationRig.Answer(DialogResult.OK, Sub(Dialog) Message = StationRig.DialogText(Dialog))
+                    ClickFlatFile(Rig)
+                    Assert.Contains(FileName, Message)
+
+                    File.WriteAllLines(Path.Combine(Folder, FileName), {"SO: FF-1", "PN-1001, 2", "SO: FF-2", "PN-1003,1"})
+                    StationRig.Answer(DialogResult.OK, Sub(Dialog) CType(Dialog, FrmTextInput).txtSalesOrder.Text = "FF-1")
+                    ClickFlatFile(Rig)
+                    StationRig.Pump(500)
+                    Assert.Equal(FrmMain.SysState.FlatFile, Rig.State())
+                    Assert.Equal("FF-1", Rig.Form.lblSalesOrder.Text)
+                    Assert.Equal(2, CInt(Rig.Rows("Expected").Single()("expected")))
+
+                    StationRig.Answer(DialogResult.OK,
+                        Sub(Dialog)
+                            CType(Dialog, FrmTextInput).txtSalesOrder.Text = "FF-9"
+                            StationRig.Answer(DialogResult.OK, Sub(Box) Message = StationRig.DialogText(Box))
+                        End Sub)
+                    ClickFlatFile(Rig)
+                    Assert.Contains("No part inventory data found", Message)
+                End Using
+            Finally
+                App.Configuration.EnableFlatFileReading = False
+                App.Configuration.FlatFileFilepath = ""
+                Directory.Delete(Folder, True)
+            End Try
+        End Sub
+
+    End Class
+
+End Namespace
