@@ -26,11 +26,6 @@ Namespace Brivevik.Tests
             Return Rig
         End Function
 
-        ''' <summary>The flat-file button is a picture box: its Click handler runs as a click runs it.</summary>
-        Private Shared Sub ClickFlatFile(Rig As StationRig)
-            GetType(FrmMain).GetMethod("btnFlatFile_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Rig.Form, {Rig.Form.btnFlatFile, EventArgs.Empty})
-        End Sub
-
         Private Shared Function Found(Rig As StationRig, PartNumber As String) As Integer
             Return CInt(Rig.Rows("Expected").First(Function(R) R("PartNumber").ToString() = PartNumber)("found"))
         End Function
@@ -177,12 +172,12 @@ Namespace Brivevik.Tests
                     Rig.WaitReady()
                     Dim Message As String = Nothing
                     StationRig.Answer(DialogResult.OK, Sub(Dialog) Message = StationRig.DialogText(Dialog))
-                    ClickFlatFile(Rig)
+                    Rig.ClickFlatFile()
                     Assert.Contains(FileName, Message)
 
                     File.WriteAllLines(Path.Combine(Folder, FileName), {"SO: FF-1", "PN-1001, 2", "SO: FF-2", "PN-1003,1"})
                     StationRig.Answer(DialogResult.OK, Sub(Dialog) CType(Dialog, FrmTextInput).txtSalesOrder.Text = "FF-1")
-                    ClickFlatFile(Rig)
+                    Rig.ClickFlatFile()
                     StationRig.Pump(500)
                     Assert.Equal(FrmMain.SysState.FlatFile, Rig.State())
                     Assert.Equal("FF-1", Rig.Form.lblSalesOrder.Text)
@@ -193,7 +188,7 @@ Namespace Brivevik.Tests
                             CType(Dialog, FrmTextInput).txtSalesOrder.Text = "FF-9"
                             StationRig.Answer(DialogResult.OK, Sub(Box) Message = StationRig.DialogText(Box))
                         End Sub)
-                    ClickFlatFile(Rig)
+                    Rig.ClickFlatFile()
                     Assert.Contains("No part inventory data found", Message)
                 End Using
             Finally

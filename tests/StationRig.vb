@@ -90,12 +90,31 @@ Namespace Brivevik.Tests
             Return Field(Of DataTable)("dtaTagList").Rows.Cast(Of DataRow)().Where(Function(R) Mark Is Nothing OrElse R("MatchKlugeTHISis").ToString() = Mark).ToList()
         End Function
 
+        ''' <summary>The flat-file button is a picture box: its Click handler runs as a click runs it.</summary>
+        Public Sub ClickFlatFile()
+            GetType(FrmMain).GetMethod("btnFlatFile_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Form, {Form.btnFlatFile, EventArgs.Empty})
+        End Sub
+
         ''' <summary>Answers the next modal dialog with Result, after Fill has set its fields.</summary>
         Public Shared Sub Answer(Result As DialogResult, Optional Fill As Action(Of Form) = Nothing)
             Dim Timer As New System.Windows.Forms.Timer With {.Interval = 100}
             AddHandler Timer.Tick,
                 Sub()
                     Dim Dialog As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(F) F.Modal)
+                    If Dialog Is Nothing Then Return
+                    Timer.Stop()
+                    Fill?.Invoke(Dialog)
+                    Dialog.DialogResult = Result
+                End Sub
+            Timer.Start()
+        End Sub
+
+        ''' <summary>As Answer, for the latest modal dialog (one shown from inside another, e.g. a message box over FrmOptions).</summary>
+        Public Shared Sub AnswerTop(Result As DialogResult, Optional Fill As Action(Of Form) = Nothing)
+            Dim Timer As New System.Windows.Forms.Timer With {.Interval = 100}
+            AddHandler Timer.Tick,
+                Sub()
+                    Dim Dialog As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(F) F.Modal)
                     If Dialog Is Nothing Then Return
                     Timer.Stop()
                     Fill?.Invoke(Dialog)

@@ -145,11 +145,11 @@ Partial Public Class FrmMain
           If (fmTextInputForm.ShowDialog() = DialogResult.OK) Then
             soId = fmTextInputForm.EnteredText
           Else
+            Me.mUseScanningBox = False
             Return
           End If
         End Using
 
-        ' This is reached only when the dialog returned OK.
         Me.mUseScanningBox = False
 
         ' Now load up all the parts for the sales order and import into the parts... try it here.

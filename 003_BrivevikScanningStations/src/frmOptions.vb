@@ -467,9 +467,9 @@ Public Class FrmOptions
 
         For Each kv In mFrmMain.MasterPartDictionary
             Dim pDictPart As Part = kv.Value
-            ' Matching relies on Part.ToString containing "PartNumber: ". When several parts
+            ' Matching relies on Part.ToString containing PartNumber & vbTab. When several parts
             ' match, the last one in dictionary order is used.
-            If Me.lstParts.SelectedItem.ToString.Contains(pDictPart.PartNumber & ": ") Then
+            If Me.lstParts.SelectedItem.ToString.Contains(pDictPart.PartNumber & vbTab) Then
                 pPart = pDictPart
             End If
         Next
@@ -510,7 +510,7 @@ Public Class FrmOptions
 
             For Each kv In mFrmMain.MasterPartDictionary
                 Dim pDictPart As Part = kv.Value
-                If Me.lstParts.SelectedItem.ToString.Contains(pDictPart.PartNumber & ": ") Then
+                If Me.lstParts.SelectedItem.ToString.Contains(pDictPart.PartNumber & vbTab) Then
                     pPart = pDictPart
                 End If
             Next
