@@ -95,12 +95,16 @@ Namespace Brivevik.Tests
             GetType(FrmMain).GetMethod("btnFlatFile_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Form, {Form.btnFlatFile, EventArgs.Empty})
         End Sub
 
-        ''' <summary>Answers the next modal dialog with Result, after Fill has set its fields.</summary>
-        Public Shared Sub Answer(Result As DialogResult, Optional Fill As Action(Of Form) = Nothing)
+        ''' <summary>
+        ''' Answers the next modal dialog with Result, after Fill has set its fields; Latest picks the
+        ''' dialog shown last (one shown from inside another, e.g. a message box over FrmOptions).
+        ''' </summary>
+        Public Shared Sub Answer(Result As DialogResult, Optional Fill As Action(Of Form) = Nothing, Optional Latest As Boolean = False)
             Dim Timer As New System.Windows.Forms.Timer With {.Interval = 100}
             AddHandler Timer.Tick,
                 Sub()
-                    Dim Dialog As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(F) F.Modal)
+                    Dim Dialogs = Application.OpenForms.Cast(Of Form)().Where(Function(F) F.Modal)
+                    Dim Dialog As Form = If(Latest, Dialogs.LastOrDefault(), Dialogs.FirstOrDefault())
                     If Dialog Is Nothing Then Return
                     Timer.Stop()
                     Fill?.Invoke(Dialog)
@@ -109,18 +113,9 @@ Namespace Brivevik.Tests
             Timer.Start()
         End Sub
 
-        ''' <summary>As Answer, for the latest modal dialog (one shown from inside another, e.g. a message box over FrmOptions).</summary>
+        ''' <summary>As Answer, for the dialog shown last.</summary>
         Public Shared Sub AnswerTop(Result As DialogResult, Optional Fill As Action(Of Form) = Nothing)
-            Dim Timer As New System.Windows.Forms.Timer With {.Interval = 100}
-            AddHandler Timer.Tick,
-                Sub()
-                    Dim Dialog As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(F) F.Modal)
-                    If Dialog Is Nothing Then Return
-                    Timer.Stop()
-                    Fill?.Invoke(Dialog)
-                    Dialog.DialogResult = Result
-                End Sub
-            Timer.Start()
+            Answer(Result, Fill, True)
         End Sub
 
         ''' <summary>The text of every label on a dialog.</summary>
