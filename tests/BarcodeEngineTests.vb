@@ -95,7 +95,7 @@ Namespace Brivevik.Tests
         End Sub
 
         <Fact>
-        Public Sub UnplugAndPlug_RaiseTheChangeBeforeTheListChanges()
+        Public Sub UnplugAndPlug_RaiseTheChangeAfterTheListChanges()
             Using port As New ScannerPort()
                 Dim engine As New BarcodeEngine()
                 engine.Open()
@@ -108,11 +108,9 @@ Namespace Brivevik.Tests
                                                            End Sub
                 port.DropClient()
                 Assert.True(changed.WaitOne(WAIT_MS))
-                Assert.True(WaitUntil(Function() engine.NumberOfConnectedScanners = 0))
                 ' The stand-in connects again by itself: the scanner is plugged back in.
                 Assert.True(changed.WaitOne(WAIT_MS))
-                Assert.True(WaitUntil(Function() engine.NumberOfConnectedScanners = 1))
-                Assert.Equal({"False:1", "True:0"}, changes)
+                Assert.Equal({"False:0", "True:1"}, changes)
                 engine.Close()
             End Using
         End Sub
@@ -186,15 +184,6 @@ Namespace Brivevik.Tests
             ' The driver's event handler is private: it is called as the driver calls it.
             GetType(BarcodeEngine).GetMethod("GotPnPEvent", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(engine, New Object() {0S, xml.ToString()})
         End Sub
-
-        Private Shared Function WaitUntil(condition As Func(Of Boolean)) As Boolean
-            Dim sw As Stopwatch = Stopwatch.StartNew()
-            Do Until condition()
-                If sw.ElapsedMilliseconds > WAIT_MS Then Return False
-                Thread.Sleep(20)
-            Loop
-            Return True
-        End Function
 
         ''' <summary>The devices program's scanner port, on a free port of 127.0.0.1.</summary>
         Private NotInheritable Class ScannerPort

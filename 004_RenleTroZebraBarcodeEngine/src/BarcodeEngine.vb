@@ -269,9 +269,8 @@ Public Class BarcodeEngine
             Dim e As ScannerPNPEvent = Utility.XmlHelper.XmlDeserialize(Of ScannerPNPEvent)(pEventInXML)
             If e Is Nothing Then Return
             For Each sc As Scanner In e.EventData.scanners
-                ' This event is raised before the list below is updated, so a handler that
-                ' reads ConnectedScanners still sees the state before this plug or unplug.
-                RaiseEvent ScannerConnectionChange(sc, e.EventData.IsConnected)
+                ' The event is raised after the list below is updated, so a handler that
+                ' reads ConnectedScanners sees the state after this plug or unplug.
                 If e.EventData.IsConnected Then
                     If m_ConnectedScanners.ContainsKey(sc.ScannerId) Then
                         ' Reconnecting a known ID replaces the stored object with the one from
@@ -296,6 +295,7 @@ Public Class BarcodeEngine
                         End If
                     End If
                 End If
+                RaiseEvent ScannerConnectionChange(sc, e.EventData.IsConnected)
             Next
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.ERR1, "excGotPnPEvent", ex)
