@@ -58,6 +58,21 @@ Namespace Brivevik.Tests
         End Sub
 
         <Fact>
+        Public Sub OrderRead_ReaderGoneAndBack_ReadingResumes()
+            Using Rig As StationRig = Lookup(New StationRig(), "SO-5001")
+                Rig.Reader.Stop()
+                Assert.True(StationRig.WaitFor(Function() Rig.Form.lblReaderStatus.BackColor = Color.Red, 30000), Rig.Form.lblReaderStatus.Text)
+                Rig.Reader.Start()
+                Assert.True(StationRig.WaitFor(Function() StationRig.IsGreen(Rig.Form.lblReaderStatus), 30000), Rig.Form.lblReaderStatus.Text)
+                StationRig.Pump(1000)
+
+                Rig.SendTag(PN1001)
+                Assert.Equal("1", Rig.Form.lblFound.Text)
+                Assert.True(StationRig.WaitFor(Function() Rig.Core.Service.GetObservations().Count = 1))
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub OrderRead_PartNotOnTheOrderAndOneTooMany_ShowUnexpected()
             Using Rig As StationRig = Lookup(New StationRig(), "SO-5001")
                 Rig.SendTag(PN1003)

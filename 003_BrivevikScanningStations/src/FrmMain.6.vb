@@ -249,6 +249,9 @@ Partial Public Class FrmMain
                         ' reader gets the current configuration.
                         UpdateRFIDCtrlFromAppSettings()
                     End If
+                    ' A station that was reading when the reader went away starts reading again. A
+                    ' new-part scan was started again by EnableDisableReader above.
+                    If isReading AndAlso mSysState <> SysState.NewPart Then TryToReEnableReadAfterReaderReconnect()
 
                     ReaderConnectionStatusWasConnected = True
                     ReaderNotFound = False
