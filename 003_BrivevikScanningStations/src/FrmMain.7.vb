@@ -389,7 +389,6 @@ Partial Public Class FrmMain
                 SetupBarcodeScanner()
             End If
 
-            UpdateConnectionStatus()
             ' Start runs only when every check finished without an exception; an exception skips
             ' it.
             tmrDeviceStatusCheck.Start()
