@@ -46,11 +46,9 @@ Partial Public Class LLRPControl
         End Sub
     End Class
 
-    ''' <summary>
-    ''' The reader's transmit power levels by table index, in dBm. The reader reports each level in dBm*100.
-    ''' </summary>
-    Public Class TransmitPowerTable
-        Private ReadOnly mLevels As New SortedList(Of UShort, Double)
+    ''' <summary>One of the reader's tables of levels by table index, in dBm.</summary>
+    Public MustInherit Class LevelTable
+        Protected ReadOnly mLevels As New SortedList(Of UShort, Double)
 
         Public ReadOnly Property Count As Integer
             Get
@@ -58,17 +56,33 @@ Partial Public Class LLRPControl
             End Get
         End Property
 
-        Public Sub Add(Index As UShort, TransmitPowerValue As Short)
-            mLevels(Index) = TransmitPowerValue / 100.0
-        End Sub
-
         Public Sub Clear()
             mLevels.Clear()
         End Sub
 
+        ''' <summary>The index of the level nearest Value (the lower index on a tie); 0 when the table is empty.</summary>
+        Protected Function ClosestIndex(Value As Double) As UShort
+            Dim Best As UShort = 0
+            For Each Level As KeyValuePair(Of UShort, Double) In mLevels
+                If Best = 0 OrElse Math.Abs(Level.Value - Value) < Math.Abs(mLevels(Best) - Value) Then Best = Level.Key
+            Next
+            Return Best
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' The reader's transmit power levels by table index, in dBm. The reader reports each level in dBm*100.
+    ''' </summary>
+    Public Class TransmitPowerTable
+        Inherits LevelTable
+
+        Public Sub Add(Index As UShort, TransmitPowerValue As Short)
+            mLevels(Index) = TransmitPowerValue / 100.0
+        End Sub
+
         ''' <summary>The index of the level nearest TxPower_dBm (the lower index on a tie); 0 when the table is empty.</summary>
         Public Function GetTxPowerIndex(TxPower_dBm As Double) As UShort
-            Return ClosestIndex(mLevels, TxPower_dBm)
+            Return ClosestIndex(TxPower_dBm)
         End Function
 
         ''' <summary>The level nearest TxPower_dBm; TxPower_dBm itself when the table is empty.</summary>
@@ -83,26 +97,17 @@ Partial Public Class LLRPControl
     ''' sensitivity, MAX_SENSITIVITY_DBM.
     ''' </summary>
     Public Class ReceiveSensitivityTable
-        Private Const MAX_SENSITIVITY_DBM As Integer = -80
-        Private ReadOnly mLevels As New SortedList(Of UShort, Double)
+        Inherits LevelTable
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return mLevels.Count
-            End Get
-        End Property
+        Private Const MAX_SENSITIVITY_DBM As Integer = -80
 
         Public Sub Add(Index As UShort, ReceiveSensitivityValue As Short)
             mLevels(Index) = MAX_SENSITIVITY_DBM + ReceiveSensitivityValue
         End Sub
 
-        Public Sub Clear()
-            mLevels.Clear()
-        End Sub
-
         ''' <summary>The index of the sensitivity nearest RxSensitivity_dBm (the lower index on a tie); 0 when the table is empty.</summary>
         Public Function GetRxSensitivityIndex(RxSensitivity_dBm As Integer) As UShort
-            Return ClosestIndex(mLevels, RxSensitivity_dBm)
+            Return ClosestIndex(RxSensitivity_dBm)
         End Function
 
         ''' <summary>The sensitivity nearest RxSensitivity_dBm; RxSensitivity_dBm itself when the table is empty.</summary>
@@ -111,13 +116,5 @@ Partial Public Class LLRPControl
             Return CInt(mLevels(GetRxSensitivityIndex(RxSensitivity_dBm)))
         End Function
     End Class
-
-    Private Shared Function ClosestIndex(Levels As SortedList(Of UShort, Double), Value As Double) As UShort
-        Dim Best As UShort = 0
-        For Each Level As KeyValuePair(Of UShort, Double) In Levels
-            If Best = 0 OrElse Math.Abs(Level.Value - Value) < Math.Abs(Levels(Best) - Value) Then Best = Level.Key
-        Next
-        Return Best
-    End Function
 
 End Class

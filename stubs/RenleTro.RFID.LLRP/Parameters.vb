@@ -478,18 +478,11 @@ Namespace RenleTro.RFID.EPCglobal.LLRP
     ''' <summary>A 96-bit EPC.</summary>
     <CLSCompliant(False)>
     Public Class EPC96
-        Inherits Parameter
+        Inherits EPCData
 
         Public Sub New(EPCAsWords As UShort())
-            MyBase.New(ParameterType.EPC96)
-            Me.EPCAsWords = EPCAsWords
+            MyBase.New(ParameterType.EPC96, EPCAsWords)
         End Sub
-
-        Public ReadOnly Property EPCAsWords As UShort()
-
-        Friend Overrides Function ToXElement() As XElement
-            Return New XElement(Me.GetType().Name, New XAttribute("EPC", String.Concat(EPCAsWords.Select(Function(W) W.ToString("X4")))))
-        End Function
     End Class
 
     ''' <summary>An EPC of any other length.</summary>
@@ -498,7 +491,11 @@ Namespace RenleTro.RFID.EPCglobal.LLRP
         Inherits Parameter
 
         Public Sub New(EPCAsWords As UShort())
-            MyBase.New(ParameterType.EPCData)
+            Me.New(ParameterType.EPCData, EPCAsWords)
+        End Sub
+
+        Protected Sub New(Type As ParameterType, EPCAsWords As UShort())
+            MyBase.New(Type)
             Me.EPCAsWords = EPCAsWords
         End Sub
 
