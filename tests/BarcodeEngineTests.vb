@@ -1,6 +1,4 @@
 Imports System.Drawing
-Imports System.Net
-Imports System.Net.Sockets
 Imports System.Reflection
 Imports System.Text
 Imports System.Threading
@@ -34,7 +32,7 @@ Namespace Brivevik.Tests
 
         <Fact>
         Public Sub Open_ListsTheScannerAndClose_ClosesIt()
-            Using port As New ScannerPort()
+            Using port As LineServer = ScannerPort()
                 Dim engine As New BarcodeEngine()
                 Dim changes As New List(Of String)
                 AddHandler engine.ScannerConnectionChange, Sub(s, connected) changes.Add(s.ScannerId & ":" & connected)
@@ -54,7 +52,7 @@ Namespace Brivevik.Tests
 
         <Fact>
         Public Sub Open_WithNoScannerThere_ReturnsZero()
-            ScannerPort.PointAtFreePort()
+            PointAtFreePort()
             Dim engine As New BarcodeEngine()
             Dim changes As Integer = 0
             AddHandler engine.ScannerConnectionChange, Sub(s, connected) changes += 1
@@ -65,7 +63,7 @@ Namespace Brivevik.Tests
 
         <Fact>
         Public Sub BarcodeSentToTheScanner_RaisesBarcodeRead()
-            Using port As New ScannerPort()
+            Using port As LineServer = ScannerPort()
                 Dim engine As New BarcodeEngine()
                 Dim read As New ManualResetEventSlim()
                 Dim scanner As Scanner = Nothing
@@ -96,7 +94,7 @@ Namespace Brivevik.Tests
 
         <Fact>
         Public Sub UnplugAndPlug_RaiseTheChangeAfterTheListChanges()
-            Using port As New ScannerPort()
+            Using port As LineServer = ScannerPort()
                 Dim engine As New BarcodeEngine()
                 engine.Open()
                 Dim changes As New List(Of String)
@@ -106,7 +104,7 @@ Namespace Brivevik.Tests
                                                                changes.Add(connected & ":" & engine.NumberOfConnectedScanners)
                                                                changed.Set()
                                                            End Sub
-                port.DropClient()
+                port.DropClients()
                 Assert.True(changed.WaitOne(WAIT_MS))
                 ' The stand-in connects again by itself: the scanner is plugged back in.
                 Assert.True(changed.WaitOne(WAIT_MS))
@@ -128,7 +126,7 @@ Namespace Brivevik.Tests
 
         <Fact>
         Public Sub Commands_OnAnOpenEngine_ReachTheScanner()
-            Using port As New ScannerPort()
+            Using port As LineServer = ScannerPort()
                 Dim engine As New BarcodeEngine()
                 engine.Open()
                 For i As Integer = 0 To Commands.Length - 1
@@ -140,7 +138,7 @@ Namespace Brivevik.Tests
 
         <Fact>
         Public Sub Commands_FailWhenNotOpenOrForAnotherScanner()
-            Using port As New ScannerPort()
+            Using port As LineServer = ScannerPort()
                 Dim engine As New BarcodeEngine()
                 For i As Integer = 0 To Commands.Length - 1
                     Assert.False(Commands(i)(engine, 1), "not open, command " & i)
@@ -155,7 +153,7 @@ Namespace Brivevik.Tests
 
         <Fact>
         Public Sub UpdateScanToConnectImage_SetsTheImageWhenItArrives()
-            ScannerPort.PointAtFreePort()
+            PointAtFreePort()
             Dim engine As New BarcodeEngine()
             Dim refreshed As Image = Nothing
             Dim arrived As New ManualResetEventSlim()
@@ -185,53 +183,18 @@ Namespace Brivevik.Tests
             GetType(BarcodeEngine).GetMethod("GotPnPEvent", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(engine, New Object() {0S, xml.ToString()})
         End Sub
 
-        ''' <summary>The devices program's scanner port, on a free port of 127.0.0.1.</summary>
-        Private NotInheritable Class ScannerPort
-            Implements IDisposable
+        ''' <summary>The devices program's scanner port, listening, with the stand-in pointed at it.</summary>
+        Private Shared Function ScannerPort() As LineServer
+            Dim port As New LineServer()
+            port.Start()
+            Environment.SetEnvironmentVariable("BRIVEVIK_SCANNER_PORT", port.Port.ToString())
+            Return port
+        End Function
 
-            Private ReadOnly m_Listener As New TcpListener(IPAddress.Loopback, 0)
-            Private ReadOnly m_Connected As New AutoResetEvent(False)
-            Private m_Client As TcpClient
-
-            Public Sub New()
-                m_Listener.Start()
-                Environment.SetEnvironmentVariable("BRIVEVIK_SCANNER_PORT", CType(m_Listener.LocalEndpoint, IPEndPoint).Port.ToString())
-                Call New Thread(AddressOf AcceptClients) With {.IsBackground = True}.Start()
-            End Sub
-
-            ''' <summary>Points the stand-in at a port where nothing listens.</summary>
-            Public Shared Sub PointAtFreePort()
-                Using port As New ScannerPort()
-                End Using
-            End Sub
-
-            Private Sub AcceptClients()
-                Try
-                    Do
-                        m_Client = m_Listener.AcceptTcpClient()
-                        m_Connected.Set()
-                    Loop
-                Catch ex As Exception
-                    ' The listener was stopped.
-                End Try
-            End Sub
-
-            Public Sub Send(line As String)
-                If m_Client Is Nothing Then m_Connected.WaitOne(WAIT_MS)
-                Dim data As Byte() = Encoding.UTF8.GetBytes(line & vbLf)
-                m_Client.GetStream().Write(data, 0, data.Length)
-            End Sub
-
-            Public Sub DropClient()
-                If m_Client Is Nothing Then m_Connected.WaitOne(WAIT_MS)
-                m_Client.Close()
-            End Sub
-
-            Public Sub Dispose() Implements IDisposable.Dispose
-                m_Listener.Stop()
-                If m_Client IsNot Nothing Then m_Client.Close()
-            End Sub
-        End Class
+        ''' <summary>Points the stand-in at a port where nothing listens.</summary>
+        Private Shared Sub PointAtFreePort()
+            Environment.SetEnvironmentVariable("BRIVEVIK_SCANNER_PORT", New LineServer().Port.ToString())
+        End Sub
 
     End Class
 

@@ -90,12 +90,7 @@ Namespace Brivevik.Tests
         End Function
 
         Private Shared Function WaitFor(ByVal Condition As Func(Of Boolean), Optional ByVal TimeoutMs As Integer = 10000) As Boolean
-            Dim Clock As Stopwatch = Stopwatch.StartNew()
-            While Clock.ElapsedMilliseconds < TimeoutMs
-                If Condition() Then Return True
-                Thread.Sleep(25)
-            End While
-            Return Condition()
+            Return StationRig.WaitFor(Condition, TimeoutMs)
         End Function
 
         Private Shared Function Key64(ByVal Key As String) As String

@@ -1,8 +1,4 @@
 Imports System.Collections.Concurrent
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Text
-Imports System.Threading
 Imports Brivevik.ScanningStations
 Imports Xunit
 
@@ -19,7 +15,8 @@ Namespace Brivevik.Tests
 
         <Fact>
         Public Sub EnabledReading_ReportsTagsAndDisableStopsThem()
-            Using port As New ReaderPort(), reader As New Reader(New LLRPControl("127.0.0.1:" & port.Port))
+            Using port As New LineServer(), reader As New Reader(New LLRPControl("127.0.0.1:" & port.Port))
+                port.Start()
                 reader.Ctrl.SetAntennaConfiguration(2, True, 30, -70)
                 reader.Ctrl.Start()
                 Assert.True(reader.WaitConnection(True))
@@ -42,7 +39,8 @@ Namespace Brivevik.Tests
 
         <Fact>
         Public Sub TagsOnDisabledAntennasOrWithAWrongPCWord_AreNotReported()
-            Using port As New ReaderPort(), reader As New Reader(New LLRPControl("127.0.0.1:" & port.Port))
+            Using port As New LineServer(), reader As New Reader(New LLRPControl("127.0.0.1:" & port.Port))
+                port.Start()
                 reader.Ctrl.SetAntennaConfiguration(1, True, 30, -70)
                 reader.Ctrl.SetAntennaConfiguration(3, False, 30, -70)
                 reader.Ctrl.Start()
@@ -62,24 +60,23 @@ Namespace Brivevik.Tests
 
         <Fact>
         Public Sub ReaderOffline_FaultsUntilItListensThenConnects()
-            Dim free As Integer = ReaderPort.FreePort()
-            Using reader As New Reader(New LLRPControl("127.0.0.1:" & free))
+            Using port As New LineServer(), reader As New Reader(New LLRPControl("127.0.0.1:" & port.Port))
                 reader.Ctrl.Start()
                 Assert.True(reader.WaitConnection(False))
                 Assert.True(reader.WaitState(LLRPControl.CtrlState.Faulted))
                 Assert.False(reader.Ctrl.IsConnected)
 
-                Using port As New ReaderPort(free)
-                    Assert.True(reader.WaitConnection(True))
-                    Assert.True(reader.WaitState(LLRPControl.CtrlState.Idle))
-                    Assert.True(reader.Ctrl.IsConnected)
-                End Using
+                port.Start()
+                Assert.True(reader.WaitConnection(True))
+                Assert.True(reader.WaitState(LLRPControl.CtrlState.Idle))
+                Assert.True(reader.Ctrl.IsConnected)
             End Using
         End Sub
 
         <Fact>
         Public Sub ClosedReaderSocket_FailsTheVersionProbeAndReconnects()
-            Using port As New ReaderPort(), reader As New Reader(New QuickProbeControl("127.0.0.1:" & port.Port))
+            Using port As New LineServer(), reader As New Reader(New QuickProbeControl("127.0.0.1:" & port.Port))
+                port.Start()
                 reader.Ctrl.Start()
                 Assert.True(reader.WaitConnection(True))
                 port.DropClients()
@@ -143,79 +140,6 @@ Namespace Brivevik.Tests
 
             Public Sub Dispose() Implements IDisposable.Dispose
                 Ctrl.ShutdownWithWait(WAIT_MS)
-            End Sub
-        End Class
-
-        ''' <summary>The devices program's reader port on 127.0.0.1: sends each line to every client.</summary>
-        Private NotInheritable Class ReaderPort
-            Implements IDisposable
-
-            Private ReadOnly mListener As TcpListener
-            Private ReadOnly mClients As New List(Of TcpClient)
-            Public ReadOnly Port As Integer
-
-            Public Sub New(Optional Port As Integer = 0)
-                mListener = New TcpListener(IPAddress.Loopback, Port)
-                mListener.Start()
-                Me.Port = CType(mListener.LocalEndpoint, IPEndPoint).Port
-                Dim accept As New Thread(AddressOf AcceptClients) With {.IsBackground = True}
-                accept.Start()
-            End Sub
-
-            Public Shared Function FreePort() As Integer
-                Dim probe As New TcpListener(IPAddress.Loopback, 0)
-                probe.Start()
-                Dim free As Integer = CType(probe.LocalEndpoint, IPEndPoint).Port
-                probe.Stop()
-                Return free
-            End Function
-
-            Private Sub AcceptClients()
-                Try
-                    Do
-                        Dim client As TcpClient = mListener.AcceptTcpClient()
-                        SyncLock mClients
-                            mClients.Add(client)
-                        End SyncLock
-                    Loop
-                Catch ex As Exception
-                    ' The listener was stopped.
-                End Try
-            End Sub
-
-            Public Sub Send(Line As String)
-                Assert.True(SpinWait.SpinUntil(Function() ClientCount() > 0, WAIT_MS), "no reader connection")
-                Dim bytes As Byte() = Encoding.ASCII.GetBytes(Line & vbLf)
-                SyncLock mClients
-                    For Each client As TcpClient In mClients
-                        client.GetStream().Write(bytes, 0, bytes.Length)
-                    Next
-                End SyncLock
-            End Sub
-
-            Private Function ClientCount() As Integer
-                SyncLock mClients
-                    Return mClients.Count
-                End SyncLock
-            End Function
-
-            Public Sub DropClients()
-                Assert.True(SpinWait.SpinUntil(Function() ClientCount() > 0, WAIT_MS), "no reader connection")
-                CloseClients()
-            End Sub
-
-            Private Sub CloseClients()
-                SyncLock mClients
-                    For Each client As TcpClient In mClients
-                        client.Close()
-                    Next
-                    mClients.Clear()
-                End SyncLock
-            End Sub
-
-            Public Sub Dispose() Implements IDisposable.Dispose
-                mListener.Stop()
-                CloseClients()
             End Sub
         End Class
 

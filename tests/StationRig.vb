@@ -7,6 +7,7 @@ Imports System.Threading
 Imports System.Windows.Forms
 Imports Brivevik.CoreService
 Imports Brivevik.ScanningStations
+Imports Xunit
 
 Namespace Brivevik.Tests
 
@@ -157,13 +158,16 @@ Namespace Brivevik.Tests
         End Sub
     End Class
 
-    ''' <summary>A TCP port on 127.0.0.1 that sends each line to every client, as the devices program does.</summary>
+    ''' <summary>
+    ''' A TCP port on 127.0.0.1 that sends each line to every client, as the devices program's reader and scanner
+    ''' ports do. It takes a free port and listens from Start on.
+    ''' </summary>
     Friend NotInheritable Class LineServer
         Implements IDisposable
 
         Private Listener As TcpListener
         Private ReadOnly Clients As New List(Of TcpClient)
-        Public Port As Integer
+        Public ReadOnly Port As Integer
 
         Public Sub New()
             Dim Probe As New TcpListener(IPAddress.Loopback, 0)
@@ -190,7 +194,17 @@ Namespace Brivevik.Tests
             Accepting.Start()
         End Sub
 
+        ''' <summary>Fails the test when no client has connected within 5 s.</summary>
+        Private Sub WaitClient()
+            Assert.True(SpinWait.SpinUntil(Function()
+                                               SyncLock Clients
+                                                   Return Clients.Count > 0
+                                               End SyncLock
+                                           End Function, 5000), "no client on port " & Port)
+        End Sub
+
         Public Sub Send(Line As String)
+            WaitClient()
             Dim Bytes As Byte() = System.Text.Encoding.UTF8.GetBytes(Line & vbLf)
             SyncLock Clients
                 For Each Client As TcpClient In Clients.ToList()
@@ -203,15 +217,25 @@ Namespace Brivevik.Tests
             End SyncLock
         End Sub
 
-        ''' <summary>Stops listening and drops every client, as when the devices program ends.</summary>
-        Public Sub [Stop]()
-            If Listener IsNot Nothing Then Listener.Stop()
+        ''' <summary>Closes every client's connection and goes on listening.</summary>
+        Public Sub DropClients()
+            WaitClient()
+            CloseClients()
+        End Sub
+
+        Private Sub CloseClients()
             SyncLock Clients
                 For Each Client As TcpClient In Clients
                     Client.Close()
                 Next
                 Clients.Clear()
             End SyncLock
+        End Sub
+
+        ''' <summary>Stops listening and drops every client, as when the devices program ends.</summary>
+        Public Sub [Stop]()
+            If Listener IsNot Nothing Then Listener.Stop()
+            CloseClients()
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
