@@ -101,6 +101,9 @@ Namespace Brivevik.Tests
             Assert.Equal(5, T.Partition)
             Assert.Equal(0L, T.CompanyPrefix)
             Assert.Equal(6789L, T.Serial)
+
+            T.Serial = Brivevik96.MaxSerialValue
+            Assert.Equal(Brivevik96.MaxSerialValue, T.Serial)
         End Sub
 
         <Fact>
@@ -114,6 +117,9 @@ Namespace Brivevik.Tests
             Dim T As Brivevik96 = Nothing
             Assert.True(Brivevik96.TryParseTagEncodingURI("urn:mellelio:tag:sgtin-96:2.5.614141.812345.6789", T))
             Assert.Equal(Brivevik96.FilterValues._Reserved_2, T.FilterValue)
+            Assert.Equal(5, T.Partition)
+            Assert.Equal(614141L, T.CompanyPrefix)
+            Assert.Equal(812345, T.ItemReference)
             Assert.Equal(6789L, T.Serial)
 
             T = Nothing

@@ -25,7 +25,7 @@ Imports RenroVo.Brivevik.TagStructure.MelleLio
     Private Const UriRegexPatternSerial As String = "([0-9]{0,12})"
 
     Public Const UriRegexPatternTagBody As String = UriRegexPatternFilterValue & "\." & _
-        UriRegexPatternFilterValue & "\." & _
+        UriRegexPatternPartitionValue & "\." & _
         UriRegexPatternCompanyPrefix & "\." & _
         UriRegexPatternItemReferene & "\." & _
         UriRegexPatternSerial
@@ -107,7 +107,10 @@ Imports RenroVo.Brivevik.TagStructure.MelleLio
     End Property
 
     Public Const MinSerialValue As Long = 0
-    Public Const MaxSerialValue As Long = 999999999999
+    ''' <summary>
+    ''' The serial field is 38 bits (37 to 0), so 2^38 - 1 is the largest serial it holds.
+    ''' </summary>
+    Public Const MaxSerialValue As Long = 274877906943
 
     ''' <summary>
     ''' These are the character codes of '0' and '9'.
@@ -292,7 +295,11 @@ Imports RenroVo.Brivevik.TagStructure.MelleLio
             Dim ParsedSerial As Long = CLng(TagParts(4))
 
             Try
-                Return New Brivevik96(PartitionValue, ParsedSerial)
+                Dim Tag As New Brivevik96(PartitionValue, ParsedSerial)
+                Tag.Partition = CInt(TagParts(1))
+                Tag.CompanyPrefix = CLng(TagParts(2))
+                Tag.ItemReference = ItemReferenceValue
+                Return Tag
             Catch ex As Exception
                 Debug.WriteLine("Brivevik96.ParseTagEncodingURI: exception")
                 Throw ex
@@ -366,7 +373,7 @@ Imports RenroVo.Brivevik.TagStructure.MelleLio
                 Return False
             End Try
 
-            Return True
+            Return Brivevik96Factory.Instance.IsValidAFI(AFI)
         End If
     End Function   ' Brivevik96.IsValidGen2PC
 
@@ -474,9 +481,9 @@ Imports RenroVo.Brivevik.TagStructure.MelleLio
         Dim FilterTestValues As FilterValues() = New FilterValues() {FilterValues._Reserved_0, FilterValues._Reserved_1, FilterValues._Reserved_2}
 
         For Each _FilterValue As FilterValues In FilterTestValues
-            ' These values cover a low serial and the largest allowed serial, 999999999999, for
+            ' These values cover a low serial and the largest allowed serial, 274877906943, for
             ' each of the filter values 0 to 2.
-            For Each _Serial As String In New String() {"100000", "999999999999"}
+            For Each _Serial As String In New String() {"100000", "274877906943"}
                 Dim T As New Brivevik96()
 
                 T.FilterValue = _FilterValue
