@@ -378,6 +378,9 @@ Namespace Brivevik.Tests
             Assert.Equal(TAG_HEX, ObsBack.EPCData)
             Assert.IsType(Of SGTIN96)(ObsBack.TagId)
             Assert.Equal(Observation.ObservationType.ItemAdded, ObsBack.ObsType)
+
+            Obs.RecordId = 42
+            Assert.Equal(42L, Obs.Clone().RecordId)
         End Sub
 
         <Fact>
@@ -418,6 +421,10 @@ Namespace Brivevik.Tests
             Dim Read As New RFIDTagReadInfo
             Read.SetObsType(Observation.ObservationTypeToString(Observation.ObservationType.ItemAdded))
             Assert.Equal(RFIDTagReadInfo.ObservationType.ItemAdded, Read.ObsType)
+            For Each Name As String In [Enum].GetNames(GetType(RFIDTagReadInfo.ObservationType))
+                Read.SetObsType(Name)
+                Assert.Equal(Name, RFIDTagReadInfo.ObservationTypeToCode(Read.ObsType))
+            Next
         End Sub
 #End Region
 

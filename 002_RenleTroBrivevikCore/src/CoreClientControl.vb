@@ -38,6 +38,10 @@ Partial Public Class CoreClientControl
     Private m_ClientContext As InstanceContext
     Private m_SerialNumber As String
     Private m_StationAuthRsp As CoreAuthResponse
+    ''' <summary>
+    ''' Guards m_StationAuthRsp, which is replaced on every sign-in and so cannot be its own lock.
+    ''' </summary>
+    Private ReadOnly m_AuthLock As New Object
     Private m_StationAuthToken As String
     Private m_ActivationCode As String
     Private m_LastErrorCode As ErrorCode
@@ -592,12 +596,13 @@ Partial Public Class CoreClientControl
                         If (Not (m_ObsQueue.IsEmpty)) Then SyncQueue(m_ObsQueue.Count)
                     Else
                         ' A reconnect always discards the old channel and builds a new
-                        ' CoreClient on the same callback context. The backoff timer restarts
+                        ' CoreClient on a new callback context. The backoff timer restarts
                         ' so authentication waits m_BackOffTime on the new client.
                         If (m_AutomaticReconnectEvent.WaitOne(0, False)) Then
                             SafelyCleanClientObject()
                             m_AutomaticReconnectEvent.Reset()
                             RaiseEvent ConnectionStatusChanged(Me, False)
+                            m_ClientContext = New InstanceContext(New CoreCallbackHandler)
                             m_Cli = New CoreClient(m_ClientContext, m_EndPointName)
                             BackoffTimer = Stopwatch.StartNew
                         End If
@@ -827,7 +832,7 @@ Partial Public Class CoreClientControl
     End Function
 
     Private Function IsAuthenticated() As Boolean
-        SyncLock m_StationAuthRsp
+        SyncLock m_AuthLock
             Return (m_StationAuthRsp IsNot Nothing) AndAlso (Not m_StationAuthRsp.IsError)
         End SyncLock
     End Function
@@ -848,41 +853,47 @@ Partial Public Class CoreClientControl
     End Function
 
     ''' <summary>
-    ''' This always leaves m_Cli and the token Nothing, so IsConnected is False afterwards.
+    ''' This leaves the token Nothing, and m_Cli Nothing unless the worker has built a new client
+    ''' meanwhile, so IsConnected is False afterwards until that client signs in. The client is
+    ''' cleaned under its own lock, so a call still running on it ends first.
     ''' Logoff is attempted only on an open, authenticated channel. A faulted WCF channel is
     ''' aborted because Close throws on it.
     ''' </summary>
     Private Sub SafelyCleanClientObject()
         If (IsTesting() = False) Then
-            Try
-                If (m_Cli IsNot Nothing) Then
-                    If m_Cli.State <> CommunicationState.Faulted Then
-                        If (IsConnected()) Then
-                            m_Cli.StationLogOff(m_StationAuthToken)
+            Dim Cli As CoreClient = m_Cli
+            If (Cli IsNot Nothing) Then
+                SyncLock Cli
+                    Try
+                        If Cli.State <> CommunicationState.Faulted Then
+                            If (IsConnected()) Then
+                                Cli.StationLogOff(m_StationAuthToken)
+                            End If
+                            Cli.Close()
+                        Else
+                            Cli.Abort()
                         End If
-                        m_Cli.Close()
-                    Else
-                        m_Cli.Abort()
-                    End If
-                End If
-            Catch ex As Exception
-                ' Close or StationLogOff can throw on a broken channel, and Abort releases it
-                ' without further communication. Under Mono, Abort of a client whose channel
-                ' never connected tries to connect first and throws; that must not end the thread.
-                Try
-                    m_Cli.Abort()
-                Catch abortEx As Exception
-                End Try
-            Finally
-                m_Cli = Nothing
-            End Try
+                    Catch ex As Exception
+                        ' Close or StationLogOff can throw on a broken channel, and Abort releases it
+                        ' without further communication. Under Mono, Abort of a client whose channel
+                        ' never connected tries to connect first and throws; that must not end the thread.
+                        Try
+                            Cli.Abort()
+                        Catch abortEx As Exception
+                        End Try
+                    Finally
+                        ' Only this client is dropped; one the worker has built since stays.
+                        Interlocked.CompareExchange(m_Cli, Nothing, Cli)
+                    End Try
+                End SyncLock
+            End If
 
             m_StationAuthToken = Nothing
         End If
     End Sub
 
     ''' <summary>
-    ''' Lock order is m_Cli and then m_StationAuthRsp, because callers hold m_Cli. Any exception
+    ''' Lock order is m_Cli and then m_AuthLock, because callers hold m_Cli. Any exception
     ''' here, including a Nothing reply or client, records NoResponse and schedules a full
     ''' reconnect.
     ''' </summary>
@@ -893,7 +904,7 @@ Partial Public Class CoreClientControl
             ' The previous error code is captured so AuthenticationChanged is raised only when
             ' the outcome changes.
             oldKey = m_StationAuthRsp.ErrCode
-            SyncLock m_StationAuthRsp
+            SyncLock m_AuthLock
                 Debug.Print(My.Resources.AuthenticationEndpointDebug & m_Cli.Endpoint.Address.ToString())
                 AppLogger.LogMsg(LogLevel.ExtremeDebug, My.Resources.AuthenticationEndpoint, m_Cli.Endpoint.Address.ToString())
 

@@ -65,8 +65,8 @@ Public Class CoreUIClientControl : Inherits RenleTro.Threading.ThreadManager
         Me.m_EndPointName = EndPointName
         Me.m_SubEvent = New System.Threading.ManualResetEvent(False)
         Me.m_ReloadListEvent = New System.Threading.ManualResetEvent(False)
-        ' One callback context is reused for every rebuilt client, so the same handler keeps
-        ' receiving callbacks across reconnects.
+        ' Each rebuilt client gets a callback context of its own in ThreadMain; the handler's
+        ' events are Shared, so subscribers keep receiving callbacks across reconnects.
         Me.m_CallbackContext = New InstanceContext(New CoreUICallbackHandler)
         ' Creating the client does not open it. The first Subscribe in ThreadMain does.
         Me.m_SvcClnt = New CoreUIClient(Me.m_CallbackContext, Me.m_EndPointName)
@@ -151,8 +151,9 @@ Public Class CoreUIClientControl : Inherits RenleTro.Threading.ThreadManager
 
                         RaiseEvent ConnectionStatusChanged(Me, False)
 
-                        ' A closed or aborted WCF client cannot be reopened, so a new one is built
-                        ' on the same callback context.
+                        ' A closed or aborted WCF client cannot be reopened, and its callback
+                        ' context was closed with it, so a new one is built on a new context.
+                        Me.m_CallbackContext = New InstanceContext(New CoreUICallbackHandler)
                         Me.m_SvcClnt = New CoreUIClient(Me.m_CallbackContext, Me.m_EndPointName)
                         StaChkTimer = Stopwatch.StartNew
                     End If

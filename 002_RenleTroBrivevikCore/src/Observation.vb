@@ -250,6 +250,7 @@ Public Class Observation
 	''' </summary>
 	Public Function Clone() As Observation
 		Dim newObs As Observation = New Observation
+		newObs.RecordId = Me.RecordId
 		newObs.ObservationTime = Me.ObservationTime
 		newObs.mEPCData = Me.mEPCData
 		newObs.SerializedTID = Me.SerializedTID

@@ -225,6 +225,8 @@ Partial Public Class RFIDTagReadInfo
 				Return "Visibility_Duplicate"
 			Case ObservationType.PortalVisibility
 				Return "PortalVisibility"
+			Case ObservationType.Deactivate
+				Return "Deactivate"
 			Case ObservationType.ItemRetrieved
 				Return "ItemRetrieved"
 			Case ObservationType.ItemRemoved
