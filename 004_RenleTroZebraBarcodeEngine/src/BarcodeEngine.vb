@@ -324,8 +324,11 @@ Public Class BarcodeEngine
             '--- Create Memorstream with the array 
             Dim ms As New MemoryStream(vArr, False)
             '--- Create image with memory stream 
+            Dim OldImage As Image = m_imgScanToConnect
             m_imgScanToConnect = Image.FromStream(ms)
             RaiseEvent ScanToConnectImageRefresh(Me, m_imgScanToConnect)
+            ' The image it replaces is released once the new one has been handed on.
+            If OldImage IsNot Nothing Then OldImage.Dispose()
         End If
     End Sub
 
