@@ -17,6 +17,8 @@ Namespace Brivevik.Tests
         Private Shared ReadOnly PN1002b As String = StationRig.Tag(100002, 3)
         Private Shared ReadOnly PN1003 As String = StationRig.Tag(100003, 4)
         Private Const FOREIGN_TAG As String = "30003074257BF7194E4000001A85"
+        ' SO-5002 lists PN-1001 on two lines.
+        Private Shared ReadOnly TWO_LINE_ORDER As String = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CoreData.xml")).Replace("</CoreData>", "<SalesOrder SalesOrderID='SO-5002' CustomerName='C' AssetQTY='3' Status='Open'><Line PartNumber='PN-1001' Qty='1' /><Line PartNumber='PN-1002' Qty='1' /><Line PartNumber='PN-1001' Qty='1' /></SalesOrder></CoreData>")
 
         Private Shared Function Lookup(Rig As StationRig, Order As String) As StationRig
             Rig.WaitReady()
@@ -32,7 +34,7 @@ Namespace Brivevik.Tests
 
         <Fact>
         Public Sub OrderRead_ExpectedTagsCountOnceAndCompleteTheOrder()
-            Using Rig As StationRig = Lookup(New StationRig(), "SO-5001")
+            Using Rig As StationRig = Lookup(New StationRig(TWO_LINE_ORDER), "SO-5001")
                 Assert.Equal(FrmMain.SysState.SalesOrder, Rig.State())
                 Assert.Equal({"PN-1001", "PN-1002"}, Rig.Rows("Expected").Select(Function(R) R("PartNumber").ToString()).ToArray())
                 Assert.Equal("3", Rig.Form.lblExpected.Text)
@@ -54,6 +56,15 @@ Namespace Brivevik.Tests
                 Assert.True(StationRig.WaitFor(Function() Rig.Core.Service.GetObservations().Count = 3))
                 Assert.All(Rig.Core.Service.GetObservations(), Sub(O) Assert.Equal("expected", O.Status))
                 Assert.Equal("complete", Rig.SalesOrderStatus("SO-5001"))
+
+                ' A part on two lines of an order is expected as often as the lines add up to.
+                Lookup(Rig, "SO-5002")
+                Assert.Equal(2, CInt(Rig.Rows("Expected").First()("expected")))
+                Rig.SendTag(StationRig.Tag(100001, 11))
+                Rig.SendTag(StationRig.Tag(100002, 12))
+                Rig.SendTag(StationRig.Tag(100001, 13))
+                Assert.Equal("Success", Rig.Form.lblMessage.Text)
+                Assert.Equal("complete", Rig.SalesOrderStatus("SO-5002"))
             End Using
         End Sub
 
@@ -80,7 +91,12 @@ Namespace Brivevik.Tests
                 Assert.True(Rig.Form.lblUnexpected.Visible)
                 Assert.Equal("1", Rig.Form.lblUnexpected.Text)
 
-                Rig.SendTag(PN1001)
+                ' A tag of another kind in a batch does not stop the tags after it.
+                Dim Batch As New List(Of LLRPControl.TagActivity) From {
+                    New LLRPControl.TagActivity(RenroVo.Brivevik.TagStructure.Brivevik96.TryConvertTagHexToEPCEncoding("30003074257BF7194E4000001A86"), 1, -55),
+                    New LLRPControl.TagActivity(RenroVo.Brivevik.TagStructure.Brivevik96.TryConvertTagHexToEPCEncoding(PN1001), 1, -55)}
+                GetType(FrmMain).GetMethod("mRFIDCtrl_TagsObserved", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Rig.Form, {Nothing, Batch})
+                StationRig.Pump(2600)
                 Rig.SendTag(StationRig.Tag(100001, 9))
                 Assert.Equal("2", Rig.Form.lblUnexpected.Text)
                 Assert.Equal(2, Found(Rig, "PN-1001"))
@@ -89,11 +105,33 @@ Namespace Brivevik.Tests
         End Sub
 
         <Fact>
+        Public Sub TagManager_AReadAgainIsAReRead_AlsoAfterTheTagWasPurged()
+            ' As FrmMain builds it.
+            Dim Manager As New TagManager(0UI, 300000, 150000)
+            Assert.Equal(TagManager.TagStatus.[New], Manager.AddTag(PN1001))
+            Assert.Equal(TagManager.TagStatus.ReRead, Manager.AddTag(PN1001))
+
+            ' Purged from the table after 200 ms (passes every 10 ms), then read twice.
+            Dim Purging As New TagManager(0UI, 300000, 40) With {.Remove_TimeOut = 200}
+            Purging.Start()
+            Try
+                Purging.AddTag(PN1002a)
+                Assert.True(StationRig.WaitFor(Function() Not Purging.isTagInList(PN1002a), 5000))
+                Assert.Equal(TagManager.TagStatus.[New], Purging.AddTag(PN1002a))
+                Assert.Equal(TagManager.TagStatus.ReRead, Purging.AddTag(PN1002a))
+            Finally
+                Purging.ShutdownWithWait(1000)
+            End Try
+        End Sub
+
+        <Fact>
         Public Sub Lookup_UnknownEmptyOrCoreDown_DoesNotStartAnOrder()
             Dim Data As String = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CoreData.xml")).Replace("</CoreData>", "<SalesOrder SalesOrderID='SO-EMPTY' CustomerName='C' AssetQTY='0' Status='Open' /></CoreData>")
             Using Rig As StationRig = Lookup(New StationRig(Data), "SO-UNKNOWN")
                 Assert.Equal(FrmMain.SysState.Idle, Rig.State())
                 Assert.Empty(Rig.Rows())
+                ' The order request gets past its headers and stops at its hidden date (README).
+                Assert.Throws(Of FormatException)(Function() Rig.Form.RequestSalesOrderDataFromRESTServer("SO-UNKNOWN"))
 
                 StationRig.Answer(DialogResult.Yes)
                 Lookup(Rig, "SO-EMPTY")

@@ -147,7 +147,7 @@ Partial Public Class FrmMain
         requestMessage.Content = content
 
         'Set the cookie and authorization headers
-        requestMessage.Headers.Add("Content-Type", "application/json")
+        requestMessage.Content.Headers.ContentType = New Headers.MediaTypeHeaderValue("application/json")
         requestMessage.Headers.Add("Cookie", "YOUR_CREDENTIALS")
         requestMessage.Headers.Add("Authorization", "YOUR_CREDENTIALS")
 

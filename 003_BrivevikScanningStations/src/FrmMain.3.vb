@@ -61,7 +61,7 @@ Partial Public Class FrmMain
             Dim detlResp As New SalesOrderDetlListResp
             Dim soMstr As New SalesOrderMstr
 
-            If (Not mClient Is Nothing) And mClient.IsConnected Then
+            If (Not mClient Is Nothing) AndAlso mClient.IsConnected Then
 
                 If Not mClient.SalesOrderMstr_GetBySalesOrderID(txtBarcode.Text, soMstr) Then
                     AppLogger.LogMsg(LogLevel.WARN_LEVEL, "FrmMain.btnLookup_Click could not read the sales order master record")
@@ -86,11 +86,13 @@ Partial Public Class FrmMain
                         ' Odd entries hold the quantities
                         For i As Integer = 1 To fields.Length - 1 Step 2
                             Dim qty As Integer
-                            ' A quantity that does not parse adds nothing to the total, but
-                            ' Long.Parse below throws on the same field and the outer Catch ends
-                            ' the lookup.
+                            ' A quantity that does not parse ends the lookup here, before the
+                            ' master record is stored, so no order is kept without its lines.
                             If Integer.TryParse(fields(i), qty) Then
                                 totalQty += qty
+                            Else
+                                AppLogger.LogMsg(LogLevel.WARN_LEVEL, "The server returned a quantity that is not a number for sales order " + txtBarcode.Text + ": " + response)
+                                Return
                             End If
                         Next
 
@@ -327,7 +329,7 @@ Partial Public Class FrmMain
                     tsFreeScan.IsOn = False
                 End If
             ElseIf rslt = Nothing Then
-                ActivityLogger.Log("Stop Reader Button Click")
+                ActivityLogger.Log("Scanner Mode Switched Off")
                 AppLogger.LogMsg(LogLevel.TRACE_LEVEL, "Exit scanner mode")
                 If mSysState = SysState.ScannerMode Then EnableAndStartNewScan()
             End If

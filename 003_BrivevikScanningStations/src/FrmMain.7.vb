@@ -101,9 +101,9 @@ Partial Public Class FrmMain
                                     ' we have an accepted tag that is not a valid Brivevik tag
                                     ActivityLogger.Log(DOOO0OO00(-2, 59765, 59744, 59730, 59730) & item.EPCTag.GetHexStringFull)
                                     AppLogger.LogMsg(LogLevel.Warning, DOOO0OO00(10, 59829, "sc_dfRWfFa6pTr", 59763, 59776) & item.EPCTag.GetHexStringFull)
-                                    ' Return ends the whole batch, so later tags in e are not
+                                    ' Only this tag is skipped; the later tags in e are still
                                     ' processed.
-                                    Return
+                                    Continue For
 
                                 End If
                             Else
@@ -147,7 +147,7 @@ Partial Public Class FrmMain
 
                                 Else
                                     ' we have tag we are trying to add to scanning station but does not match the tag type
-                                    Return
+                                    Continue For
                                 End If
                             End If
 
@@ -178,8 +178,11 @@ Partial Public Class FrmMain
 
         Try
 
-            ' The old client is shut down and dropped so only one client runs at a time.
+            ' The old client is shut down and dropped so only one client runs at a time, and its
+            ' late events no longer reach this form.
             If mClient IsNot Nothing Then
+                RemoveHandler mClient.ConnectionStatusChanged, AddressOf Client_ConnectionStatusChanged
+                RemoveHandler mClient.AuthenticationChanged, AddressOf Client_AuthenticatedChanged
                 mClient.Shutdown()
                 Thread.Sleep(500)
                 mClient = Nothing

@@ -62,6 +62,7 @@ Public Class TagManager
         AntennaListForProduction = New List(Of TagAntennaPair)
         m_ProductionCount = ProductionCount
         TagDataHash = New Hashtable(Def_Max_Tag_List_size)
+        Remove_TimeOut = Def_Remove_Time
 
         Dup_Report_Time = DupRptTime
 
@@ -125,9 +126,10 @@ Public Class TagManager
                                 End If
                             End While
 
-                            'Loop thru List and remove timedout entries
+                            'Loop thru List and remove timedout entries, with their antenna pairs
                             For Each sKeys As String In KeysList
                                 TagDataHash.Remove(sKeys)
+                                AntennaListForProduction.RemoveAll(Function(Pair) Pair.TagID = sKeys)
                             Next
 
                         End SyncLock
@@ -160,6 +162,7 @@ Public Class TagManager
 
             m_ProductionCount = 0
             TagDataHash.Clear()
+            AntennaListForProduction.Clear()
 
         End SyncLock
     End Sub
@@ -261,6 +264,7 @@ Public Class TagManager
             ' Both the removal and duplicate windows start at the first read.
             DuplicateTime = Timestamp
             Status = TagStatus.[New]
+            GoodTag = True
         End Sub
     End Class
 
@@ -270,8 +274,11 @@ Public Class TagManager
             If TagDataHash.Contains(TagId) Then
                 '" if NOT OK then Tag is NOT " have to reread to remove.
                 TagDataHash.Remove(TagId)
+                AntennaListForProduction.RemoveAll(Function(Pair) Pair.TagID = TagId)
+                Return True
             End If
         End SyncLock
+        Return False
 
     End Function
     Public Function isTagInList(TagId As String) As Boolean
@@ -300,11 +307,11 @@ Public Class TagManager
 
                 Dim TD As TagData = DirectCast(TagDataHash(TagId), TagData)
 
-                TD.GoodTag = False
+                ' A tag is taken off the count once, however often it is marked bad, and the count
+                ' never goes below zero.
+                If TD.GoodTag AndAlso m_ProductionCount > 0 Then m_ProductionCount -= 1
 
-                ' Each call subtracts one, even for a tag already marked bad. At zero, the UInt32
-                ' subtraction overflows and throws when overflow checks are on.
-                m_ProductionCount -= 1
+                TD.GoodTag = False
 
             End If
 

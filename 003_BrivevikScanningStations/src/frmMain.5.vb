@@ -363,12 +363,16 @@ Partial Public Class FrmMain
                     If Me.MasterPartDictionary.ContainsKey(extractAPartNumber(detl.PartNumber)) = True Then
                         'next line of code is simply preperation of summary data, not the best practice, but it will work.
 
-                        Dim aSOContext As New PartCount(0, detl.Qty)
-                        Dim aPartAndContext As New PartAndCounter(detl.PartNumber, aSOContext)
+                        If Me.dictPartCounters.ContainsKey(detl.PartNumber) Then
+                            ' A part number repeated across detail lines adds its quantity to the
+                            ' counter of the first of them.
+                            Me.dictPartCounters(detl.PartNumber).partCount.ExpectedCount += detl.Qty
+                        Else
+                            Dim aSOContext As New PartCount(0, detl.Qty)
+                            Dim aPartAndContext As New PartAndCounter(detl.PartNumber, aSOContext)
 
-                        ' Add throws on a part number repeated across detail lines. The catch then
-                        ' logs it, and the remaining details are skipped.
-                        Me.dictPartCounters.Add(aPartAndContext.partNumber, aPartAndContext)
+                            Me.dictPartCounters.Add(aPartAndContext.partNumber, aPartAndContext)
+                        End If
                         ' Counts only details whose part is in the master dictionary. This is the
                         ' number of summary rows the refresh loop walks.
                         partGridSize = partGridSize + 1
