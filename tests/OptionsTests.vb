@@ -252,9 +252,12 @@ Namespace Brivevik.Tests
 
         <Fact>
         Public Sub Parts_EditSavesTheDescriptionAndRemoveTakesThePartOut()
-            Using Rig As New StationRig()
+            ' XPN-1003 ends with another part's number and comes before it in the part master.
+            Dim Data As String = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CoreData.xml")).Replace("<Part PartNumber=""PN-1003""", "<Part PartNumber=""XPN-1003"" ItemReference=""100009"" Description=""Spare cover"" /><Part PartNumber=""PN-1003""")
+            Using Rig As New StationRig(Data)
                 Rig.WaitReady()
                 Dim Left As String() = Nothing
+                Dim AfterSpare As String() = Nothing
                 OpenOptions(Rig, PASSWORD, DialogResult.Cancel,
                     Sub(Dialog)
                         Dim Options As FrmOptions = CType(Dialog, FrmOptions)
@@ -267,11 +270,16 @@ Namespace Brivevik.Tests
                                 EditPart.btnOK.PerformClick()
                             End Sub)
                         Options.btnEditPart.PerformClick()
+                        Options.lstParts.SelectedIndex = Array.FindIndex(Listed(Options), Function(Item) Item.StartsWith("XPN-1003"))
+                        StationRig.AnswerTop(DialogResult.Yes)
+                        Options.btnRemovePart.PerformClick()
+                        AfterSpare = Listed(Options)
                         Options.lstParts.SelectedIndex = Array.FindIndex(Listed(Options), Function(Item) Item.StartsWith("PN-1003"))
                         StationRig.AnswerTop(DialogResult.Yes)
                         Options.btnRemovePart.PerformClick()
                         Left = Listed(Options)
                     End Sub)
+                Assert.Equal({"PN-1001" & vbTab & "Pallet frame", "PN-1002" & vbTab & "Side panel, left", "PN-1003" & vbTab & "Top cover"}, AfterSpare)
                 Assert.Equal({"PN-1001" & vbTab & "Pallet frame", "PN-1002" & vbTab & "Side panel, left"}, Left)
                 Assert.Equal("Side panel, left", CoreParts(Rig).Single(Function(P) P.PartNumber = "PN-1002").Description)
                 Assert.DoesNotContain(CoreParts(Rig), Function(P) P.PartNumber = "PN-1003")

@@ -39,6 +39,11 @@ Namespace Brivevik.Tests
                 Assert.Equal(3, Rig.Form.MasterPartDictionary.Count)
                 Assert.Equal("PN-1002", Rig.Form.MasterPartDictionary("100002").PartNumber)
                 Assert.True(StationRig.WaitFor(Function() Rig.Form.lblBarcodeStatus.Text = "Scanner: Connected"))
+
+                ' The on-screen keyboard button puts the typing into the barcode box.
+                Rig.Form.btnLookup.Select()
+                CType(Rig.Form.oskbBarcode.Controls(0), Button).PerformClick()
+                Assert.Same(Rig.Form.txtBarcode, Rig.Form.ActiveControl)
             End Using
         End Sub
 

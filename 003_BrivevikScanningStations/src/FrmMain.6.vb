@@ -96,9 +96,10 @@ Partial Public Class FrmMain
             ' item reference comes from ItemRef.
             newPart = New Part(PartToAdd.PartNumber, PartToAdd.Description, ItemRef)
             ' The local entry is added before the core call, so a duplicate ItemRef throws before
-            ' core is contacted. The entry is kept even if the upsert fails.
+            ' core is contacted. The entry is dropped again if the upsert fails.
             MasterPartDictionary.Add(newPart.ItemReference, newPart)
             If mClient.PartMaster_Upsert(newPart, response) = False Then
+                MasterPartDictionary.Remove(newPart.ItemReference)
                 AppLogger.LogMsg(LogLevel.Error, $"Part add to core failed: {response.ErrMsg}")
                 ShowMessage("Part add to core Failed", Color.Red, 30)
             Else
@@ -326,7 +327,7 @@ Partial Public Class FrmMain
                     If mClient Is Nothing AndAlso mRFIDCtrl IsNot Nothing Then StartRFIDCoreClient(mRFIDCtrl.ActivationKey)
                 End If
 
-                mRFIDCtrl_isConnected = True
+                mRFIDCtrl_isConnected = isCtrlConnected
             End If
 
         Catch ex As Exception

@@ -460,7 +460,7 @@ Partial Class FrmMain
         'oskbBarcode
         '
         Me.oskbBarcode.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
-        Me.oskbBarcode.FocusControl = Me.oskbBarcode
+        Me.oskbBarcode.FocusControl = Me.txtBarcode
         Me.oskbBarcode.Location = New System.Drawing.Point(938, 617)
         Me.oskbBarcode.Margin = New System.Windows.Forms.Padding(5)
         Me.oskbBarcode.Name = "oskbBarcode"

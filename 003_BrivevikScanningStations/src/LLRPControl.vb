@@ -783,9 +783,10 @@ Partial Public Class LLRPControl
             End If
 
         Catch ex As Exception
-            ' Exceptions are only logged; the state stays as last set, and the main loop retries
-            ' on its next pass while IsConnected is False.
+            ' The state stays as last set. A connection left open by a failed initialisation is
+            ' closed, so the main loop retries on its next pass while IsConnected is False.
             AppLogger.LogMsg(LogLevel.Warning, "Connection failed  {0}", ex)
+            If IsConnected Then Call CloseConnection()
 
         End Try
     End Sub

@@ -268,13 +268,16 @@ Public Class FrmOptions
     ''' </summary>
     ''' <returns>TRUE, if OK. FALSE if a field failed to pass verification.</returns>
     Private Function ValidateForm() As Boolean
+        ' A failed check below selects its page directly, so the menu's next ShowTab must not take
+        ' the page shown before as the current one.
+        Me.mCurrentTab = Nothing
         '' "GENERAL" tab
         If Not Me.mValidator.IsControlValid(Me.txtCoreEndpointName) Then
             ' Checks run in a fixed order and only the first failing field is reported. The REST
             ' address and flat-file path are not checked.
             RenleTro.Windows.Forms.BigMessageBox.Show("Host Endpoint cannot be empty.", "Options", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
-            ' TabPages is looked up by page Name here. This path does not update mCurrentTab or
-            ' the menu highlight.
+            ' TabPages is looked up by page Name here. This path does not update the menu
+            ' highlight.
             Me.tbcPanels.SelectedTab = Me.tbcPanels.TabPages("tabGeneral")
             Me.txtCoreEndpointName.Select()
             Return False
@@ -467,9 +470,9 @@ Public Class FrmOptions
 
         For Each kv In mFrmMain.MasterPartDictionary
             Dim pDictPart As Part = kv.Value
-            ' Matching relies on Part.ToString containing PartNumber & vbTab. When several parts
+            ' Matching relies on Part.ToString starting with PartNumber & vbTab. When several parts
             ' match, the last one in dictionary order is used.
-            If Me.lstParts.SelectedItem.ToString.Contains(pDictPart.PartNumber & vbTab) Then
+            If Me.lstParts.SelectedItem.ToString.StartsWith(pDictPart.PartNumber & vbTab) Then
                 pPart = pDictPart
             End If
         Next
@@ -510,7 +513,7 @@ Public Class FrmOptions
 
             For Each kv In mFrmMain.MasterPartDictionary
                 Dim pDictPart As Part = kv.Value
-                If Me.lstParts.SelectedItem.ToString.Contains(pDictPart.PartNumber & vbTab) Then
+                If Me.lstParts.SelectedItem.ToString.StartsWith(pDictPart.PartNumber & vbTab) Then
                     pPart = pDictPart
                 End If
             Next

@@ -27,7 +27,7 @@ Namespace RenleTro
         Public Property FocusControl As Control
 
         Private Sub ButtonClick(sender As Object, e As EventArgs)
-            If FocusControl IsNot Nothing Then FocusControl.Focus()
+            If FocusControl IsNot Nothing Then FocusControl.Select()
             Dim program As String = KeyboardPrograms.FirstOrDefault(Function(p) File.Exists(p))
             If program Is Nothing Then Return
             Try
