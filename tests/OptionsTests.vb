@@ -253,7 +253,7 @@ Namespace Brivevik.Tests
         <Fact>
         Public Sub Parts_EditSavesTheDescriptionAndRemoveTakesThePartOut()
             ' XPN-1003 ends with another part's number and comes before it in the part master.
-            Dim Data As String = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CoreData.xml")).Replace("<Part PartNumber=""PN-1003""", "<Part PartNumber=""XPN-1003"" ItemReference=""100009"" Description=""Spare cover"" /><Part PartNumber=""PN-1003""")
+            Dim Data As String = StationRig.DefaultData().Replace("<Part PartNumber=""PN-1003""", "<Part PartNumber=""XPN-1003"" ItemReference=""100009"" Description=""Spare cover"" /><Part PartNumber=""PN-1003""")
             Using Rig As New StationRig(Data)
                 Rig.WaitReady()
                 Dim Left As String() = Nothing

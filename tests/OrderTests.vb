@@ -18,7 +18,7 @@ Namespace Brivevik.Tests
         Private Shared ReadOnly PN1003 As String = StationRig.Tag(100003, 4)
         Private Const FOREIGN_TAG As String = "30003074257BF7194E4000001A85"
         ' SO-5002 lists PN-1001 on two lines.
-        Private Shared ReadOnly TWO_LINE_ORDER As String = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CoreData.xml")).Replace("</CoreData>", "<SalesOrder SalesOrderID='SO-5002' CustomerName='C' AssetQTY='3' Status='Open'><Line PartNumber='PN-1001' Qty='1' /><Line PartNumber='PN-1002' Qty='1' /><Line PartNumber='PN-1001' Qty='1' /></SalesOrder></CoreData>")
+        Private Shared ReadOnly TWO_LINE_ORDER As String = StationRig.DefaultData().Replace("</CoreData>", "<SalesOrder SalesOrderID='SO-5002' CustomerName='C' AssetQTY='3' Status='Open'><Line PartNumber='PN-1001' Qty='1' /><Line PartNumber='PN-1002' Qty='1' /><Line PartNumber='PN-1001' Qty='1' /></SalesOrder></CoreData>")
 
         Private Shared Function Lookup(Rig As StationRig, Order As String) As StationRig
             Rig.WaitReady()
@@ -126,7 +126,7 @@ Namespace Brivevik.Tests
 
         <Fact>
         Public Sub Lookup_UnknownEmptyOrCoreDown_DoesNotStartAnOrder()
-            Dim Data As String = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CoreData.xml")).Replace("</CoreData>", "<SalesOrder SalesOrderID='SO-EMPTY' CustomerName='C' AssetQTY='0' Status='Open' /></CoreData>")
+            Dim Data As String = StationRig.DefaultData().Replace("</CoreData>", "<SalesOrder SalesOrderID='SO-EMPTY' CustomerName='C' AssetQTY='0' Status='Open' /></CoreData>")
             Using Rig As StationRig = Lookup(New StationRig(Data), "SO-UNKNOWN")
                 Assert.Equal(FrmMain.SysState.Idle, Rig.State())
                 Assert.Empty(Rig.Rows())

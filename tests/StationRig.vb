@@ -32,7 +32,7 @@ Namespace Brivevik.Tests
         ''' <summary>Starts the stand-ins (the Core one with Data, or the default data) and opens the window.</summary>
         Public Sub New(Optional Data As String = Nothing, Optional StartCore As Boolean = True, Optional StartDevices As Boolean = True)
             DataFile = Path.Combine(Path.GetTempPath(), "StationRig." & Guid.NewGuid().ToString("N") & ".xml")
-            File.WriteAllText(DataFile, If(Data, File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CoreData.xml"))))
+            File.WriteAllText(DataFile, If(Data, DefaultData()))
             If StartCore Then StartCoreService()
             If StartDevices Then
                 Reader.Start()
@@ -44,6 +44,11 @@ Namespace Brivevik.Tests
             Form = New FrmMain()
             Form.Show()
         End Sub
+
+        ''' <summary>The Core stand-in's own data (CoreData.xml beside the tests), for a test to change.</summary>
+        Public Shared Function DefaultData() As String
+            Return File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CoreData.xml"))
+        End Function
 
         Public Sub StartCoreService()
             Core = New CoreServiceHost(DataFile, CORE_PORT)

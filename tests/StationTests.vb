@@ -49,7 +49,7 @@ Namespace Brivevik.Tests
 
         <Fact>
         Public Sub Start_WithTheStationMissingFromTheCoreList_LeavesTheCoreLabelRed()
-            Dim Data As String = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CoreData.xml")).Replace(StationRig.STATION_KEY, "999:00:00:00:00:00:00")
+            Dim Data As String = StationRig.DefaultData().Replace(StationRig.STATION_KEY, "999:00:00:00:00:00:00")
             Using Rig As New StationRig(Data)
                 Assert.True(StationRig.WaitFor(Function() StationRig.IsGreen(Rig.Form.lblReaderStatus)))
                 StationRig.Pump(10000)
