@@ -9,7 +9,7 @@ export MONO_IOMAP=all
 mono stubs/CoreService/bin/Debug/CoreService.exe < /dev/null > core-service.log 2>&1 &
 core=$!
 sleep 2
-(cd 003_BrivevikScanningStations/src/bin/Debug && exec mono BrivevikScanningStations.exe) > station.log 2>&1 &
+(cd Brivevik.ScanningStations/bin/Debug && exec mono BrivevikScanningStations.exe) > station.log 2>&1 &
 station=$!
 trap 'kill $core $station 2>/dev/null' EXIT
 mono stubs/Devices/bin/Debug/Devices.exe
