@@ -16,18 +16,18 @@ Imports RenroVo.Brivevik.TagStructure.MelleLio
 
     Public Const UriTagType As String = "sgtin-96"
 
-    Public Const UriRegexPatternPrefix As String = "urn:mellelio:tag:sgtin-96:"
+    Public Const UriRegexPatternPrefix As String = UriMelleLioTagTypePrefix & UriTagType & ":"
     Private Const UriRegexPatternNone As String = ""
     Private Const UriRegexPatternFilterValue As String = "[0-7]"
     Private Const UriRegexPatternPartitionValue As String = "[0-6]"
     Private Const UriRegexPatternCompanyPrefix As String = "([0-9]{6,12})"
-    Private Const UriRegexPatternItemReferene As String = "([0-9]{1,7})"
+    Private Const UriRegexPatternItemReference As String = "([0-9]{1,7})"
     Private Const UriRegexPatternSerial As String = "([0-9]{0,12})"
 
     Public Const UriRegexPatternTagBody As String = UriRegexPatternFilterValue & "\." & _
         UriRegexPatternPartitionValue & "\." & _
         UriRegexPatternCompanyPrefix & "\." & _
-        UriRegexPatternItemReferene & "\." & _
+        UriRegexPatternItemReference & "\." & _
         UriRegexPatternSerial
 
     ''' <summary>
@@ -270,11 +270,8 @@ Imports RenroVo.Brivevik.TagStructure.MelleLio
         Dim UriParts() As String
         Dim TagParts() As String
 
-        Dim PartitionValue As FilterValues
-        Dim CompanyPrefixValue As String
+        Dim ParsedFilterValue As FilterValues
         Dim ItemReferenceValue As Integer
-        Dim SerialValue As String
-        Dim CheckDigitValue As String
 
         ' Quick and dirty attempt to support tag uri without prefix
         If Regex.IsMatch(Uri, UriRegexPatternTagShort) Then Uri = UriMelleLioTagTypePrefix & Uri
@@ -287,15 +284,12 @@ Imports RenroVo.Brivevik.TagStructure.MelleLio
             ' "mellelio", "tag", "sgtin-96" and the body, so the dotted fields are at index 4.
             TagParts = UriParts(4).Split("."c)
 
-            PartitionValue = TagParts(0)
-            CompanyPrefixValue = TagParts(1)
+            ParsedFilterValue = TagParts(0)
             ItemReferenceValue = CInt(TagParts(3))
-            SerialValue = TagParts(3)
-            CheckDigitValue = TagParts(4)
             Dim ParsedSerial As Long = CLng(TagParts(4))
 
             Try
-                Dim Tag As New Brivevik96(PartitionValue, ParsedSerial)
+                Dim Tag As New Brivevik96(ParsedFilterValue, ParsedSerial)
                 Tag.Partition = CInt(TagParts(1))
                 Tag.CompanyPrefix = CLng(TagParts(2))
                 Tag.ItemReference = ItemReferenceValue
@@ -391,15 +385,15 @@ Imports RenroVo.Brivevik.TagStructure.MelleLio
     End Function
 
     Protected Shared Function IsItemReferenceValid(ByVal _ItemReference As String) As Boolean
-        Return Regex.IsMatch(_ItemReference, UriRegexPatternItemReferene)
+        Return Regex.IsMatch(_ItemReference, UriRegexPatternItemReference)
     End Function
 
     Protected Shared Function IsSerialValid(ByVal _Serial As String) As Boolean
         Return Regex.IsMatch(_Serial, UriRegexPatternSerial)
     End Function
 
-    Protected Shared Function IsCompanyPrefixValid(ByVal _Serial As String) As Boolean
-        Return Regex.IsMatch(_Serial, UriRegexPatternCompanyPrefix)
+    Protected Shared Function IsCompanyPrefixValid(ByVal _CompanyPrefix As String) As Boolean
+        Return Regex.IsMatch(_CompanyPrefix, UriRegexPatternCompanyPrefix)
     End Function
 
     ''' <summary>
@@ -575,21 +569,19 @@ Imports RenroVo.Brivevik.TagStructure.MelleLio
         #Const TRACECODE = True
 
 #If TRACECODE Then
-        If 1 = 1 Then
-            Dim s1 As String = TagData.GetTagUriString()
+        Dim s1 As String = TagData.GetTagUriString()
 
-            Dim T As Brivevik96 = Nothing
-            Try
-                T = ParseTagEncodingURI(s1)
-            Catch ex As Exception
-                Debug.WriteLine(String.Format("Brivevik96.TestTagUriRoundTrip: Round trip failed for Tag URI '{0}' because '{1}'", s1, ex.Message))
-            End Try
+        Dim T As Brivevik96 = Nothing
+        Try
+            T = ParseTagEncodingURI(s1)
+        Catch ex As Exception
+            Debug.WriteLine(String.Format("Brivevik96.TestTagUriRoundTrip: Round trip failed for Tag URI '{0}' because '{1}'", s1, ex.Message))
+        End Try
 
-            If T IsNot Nothing Then
-                Dim s2 As String = T.GetTagUriString()
-                If s1 <> s2 Then
-                    Debug.WriteLine(String.Format("Brivevik96.TestTagUriRoundTrip: Round trip failed for Tag URI '{0}' to '{1}'", s1, s2))
-                End If
+        If T IsNot Nothing Then
+            Dim s2 As String = T.GetTagUriString()
+            If s1 <> s2 Then
+                Debug.WriteLine(String.Format("Brivevik96.TestTagUriRoundTrip: Round trip failed for Tag URI '{0}' to '{1}'", s1, s2))
             End If
         End If
 #End If
