@@ -93,8 +93,7 @@ Partial Public Class CoreClientControl
         Dim retValue As String = Nothing
 
         Try
-            Dim temp() As Byte = System.Text.Encoding.UTF8.GetBytes(aString)
-            retValue = Convert.ToBase64String(temp)
+            retValue = Convert.ToBase64String(System.Text.Encoding.UTF8.GetBytes(aString))
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.Error, My.Resources.StringToBase64Error, aString, ex.Message)
         End Try
@@ -571,7 +570,6 @@ Partial Public Class CoreClientControl
             m_UpTime = DateTime.Now
             m_LastAliveStatus = DateTime.Now.Subtract(New TimeSpan(0, 0, 10))
             m_ObsStore.Initialize()
-            Dim queueSweepCount As Integer = 0
 
             ' WaitAny returns the lowest signalled index. The index is only checked for
             ' timeout, so any signalled handle just wakes the loop early. A manual-reset event
@@ -586,7 +584,6 @@ Partial Public Class CoreClientControl
             AppLogger.LogMsg(LogLevel.ExtremeDebug, My.Resources.StationControlStart)
             Do
                 Try
-                    queueSweepCount = 0
                     ' On shutdown, everything still in memory is moved to the local store so
                     ' it survives the restart. The loop then ends after this pass.
                     If (ShutdownEvent.WaitOne(10, False)) Then
@@ -749,11 +746,11 @@ Partial Public Class CoreClientControl
 
                         idxEvent = WaitHandle.WaitAny([handles], SelectTimeout, False)
 
-                        ' 258 is WaitHandle.WaitTimeout, so this branch runs only when no
-                        ' handle was signalled within SelectTimeout. While connected, that is
+                        ' This branch runs only when no handle was signalled within
+                        ' SelectTimeout. While connected, that is
                         ' 15000 ms, so station status is re-sent about every 15 seconds of
                         ' idle time.
-                        If (idxEvent = 258) Then
+                        If (idxEvent = WaitHandle.WaitTimeout) Then
                             'this is to exclude checks when shutting down, and also so we won't recursively set the event here
                             If (IsConnected()) Then
                                 SendStationStatus()
@@ -837,9 +834,9 @@ Partial Public Class CoreClientControl
         End SyncLock
     End Function
 
-    Private Sub SetLastError(ByVal [errObj] As CoreMessage)
-        m_LastErrorCode = [errObj].ErrCode
-        m_LastErrorMsg = [errObj].ErrMsg
+    Private Sub SetLastError(ByVal errObj As CoreMessage)
+        m_LastErrorCode = errObj.ErrCode
+        m_LastErrorMsg = errObj.ErrMsg
     End Sub
 
     Private Function SubscribeDeviceAlerts() As Boolean
@@ -898,12 +895,12 @@ Partial Public Class CoreClientControl
     ''' reconnect.
     ''' </summary>
     Private Function AuthenticateStation() As Boolean
-        Dim oldKey As ErrorCode
+        Dim oldErrCode As ErrorCode
         Dim ret As Boolean = False
         Try
             ' The previous error code is captured so AuthenticationChanged is raised only when
             ' the outcome changes.
-            oldKey = m_StationAuthRsp.ErrCode
+            oldErrCode = m_StationAuthRsp.ErrCode
             SyncLock m_AuthLock
                 Debug.Print(My.Resources.AuthenticationEndpointDebug & m_Cli.Endpoint.Address.ToString())
                 AppLogger.LogMsg(LogLevel.ExtremeDebug, My.Resources.AuthenticationEndpoint, m_Cli.Endpoint.Address.ToString())
@@ -920,7 +917,7 @@ Partial Public Class CoreClientControl
                 ' The token always follows the latest stored reply. Every later service call
                 ' uses it.
                 m_StationAuthToken = m_StationAuthRsp.AuthToken
-                If (Not (oldKey = m_StationAuthRsp.ErrCode)) Then RaiseEvent AuthenticationChanged(Me, m_StationAuthRsp)
+                If (Not (oldErrCode = m_StationAuthRsp.ErrCode)) Then RaiseEvent AuthenticationChanged(Me, m_StationAuthRsp)
                 SetLastError(m_StationAuthRsp)
                 AppLogger.LogMsg(LogLevel.ExtremeDebug, My.Resources.AuthenticateStationReply, m_StationAuthRsp.IsError.ToString, m_StationAuthRsp.ErrMsg)
 

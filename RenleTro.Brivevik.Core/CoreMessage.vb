@@ -102,7 +102,7 @@ Public MustInherit Class CoreMessage
         Get
             ' Numeric comparison on the enum value. Renumbering ErrorCode members changes which
             ' codes count as transmission errors.
-            Return (Me.ErrCode >= 13)
+            Return (Me.ErrCode >= ErrorCode.ServerFault)
         End Get
     End Property
 

@@ -5,11 +5,11 @@ Public Class CoreUICallbackHandler
     ''' Shared events: every handler instance raises to the same subscribers. These subscribers stay
     ''' referenced until they detach.
     ''' </summary>
-    Public Shared Event ServiceStateStateChanged As ServiceStateChangedDelegate
+    Public Shared Event ServiceStateChangedEvent As ServiceStateChangedDelegate
     Public Shared Event StationEvent As StationChangedDelegate
 
     Public Sub ServiceStateChanged(ByVal DBStatus As ServiceStatus) Implements ICoreUIServiceEvents.ServiceStateChanged
-        RaiseEvent ServiceStateStateChanged(DBStatus)
+        RaiseEvent ServiceStateChangedEvent(DBStatus)
     End Sub
 
     ''' <summary>

@@ -124,9 +124,8 @@ Public Class CoreUIClientControl : Inherits RenleTro.Threading.ThreadManager
         ' Indexes are 0 reload, 1 disconnect, 2 shutdown. WaitAny reports the lowest index when
         ' several are set.
         Dim WaitEvents() As System.Threading.WaitHandle = New System.Threading.WaitHandle(2) {Me.m_ReloadListEvent, Me.m_DisconnectEvent, Me.ShutdownEvent}
-        Dim waitidx As Integer = 0
         Dim ShutdownThread As Boolean = False
-        Dim MustAuthenticate As Boolean = False
+        Dim WasConnected As Boolean = False
         Dim RecvTimeout As Integer = RECV_TIMEOUT
         Dim StaChkTimer As Stopwatch = New Stopwatch
         ' 1 ms threshold, so the first connection attempt happens on the first pass.
@@ -160,12 +159,12 @@ Public Class CoreUIClientControl : Inherits RenleTro.Threading.ThreadManager
 
                     'Service client isn't connected
                     If Not (Me.IsConnected) Then
-                        ' MustAuthenticate true means the previous pass was connected. The loss is
+                        ' WasConnected true means the previous pass was connected. The loss is
                         ' reported once and the retry timer restarts.
-                        If MustAuthenticate Then
+                        If WasConnected Then
                             StaChkTimer = Stopwatch.StartNew
                             RaiseEvent ConnectionStatusChanged(Me, False)
-                            MustAuthenticate = False
+                            WasConnected = False
                         End If
 
                         'We only try to reconnect once every five seconds in a separate thread
@@ -179,7 +178,7 @@ Public Class CoreUIClientControl : Inherits RenleTro.Threading.ThreadManager
                             If Not ConnectToApplicationService() Then
                                 StaChkTimer = Stopwatch.StartNew
                             Else
-                                MustAuthenticate = True
+                                WasConnected = True
                                 RaiseEvent ConnectionStatusChanged(Me, True)
                             End If
                         End If
@@ -189,8 +188,7 @@ Public Class CoreUIClientControl : Inherits RenleTro.Threading.ThreadManager
                         RecvTimeout = CMD_TIMEOUT_GET
                     End If
 
-                    waitidx = System.Threading.WaitHandle.WaitAny(WaitEvents, RecvTimeout, False)
-                    Select Case waitidx
+                    Select Case System.Threading.WaitHandle.WaitAny(WaitEvents, RecvTimeout, False)
                         Case System.Threading.WaitHandle.WaitTimeout 'Nothing happened, ping the service
                             If Me.IsConnected Then
                                 ' GetVersion serves as the keepalive. If it throws, the exception

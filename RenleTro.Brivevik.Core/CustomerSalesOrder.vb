@@ -88,20 +88,20 @@ Public Class CustomerSalesOrder
     ''' the default error state.
     ''' </summary>
     Public Function Clone() As CustomerSalesOrder
-        Dim SOrderMstr As New CustomerSalesOrder
-        SOrderMstr.RecordId = Me.RecordId
-        SOrderMstr.SalesOrderID = Me.SalesOrderID
-        SOrderMstr.PartNumber = Me.PartNumber
-        SOrderMstr.Qty = Me.Qty
-        SOrderMstr.ItemReference = Me.ItemReference
-        SOrderMstr.Description = Me.Description
-        SOrderMstr.Serial = Me.Serial
-        SOrderMstr.Status = Me.Status
-        SOrderMstr.CompleteDate = Me.CompleteDate
-        SOrderMstr.Notes = Me.Notes
-        SOrderMstr.DateAdded = Me.DateAdded
-        SOrderMstr.LastAccessed = Me.LastAccessed
+        Dim CustOrder As New CustomerSalesOrder
+        CustOrder.RecordId = Me.RecordId
+        CustOrder.SalesOrderID = Me.SalesOrderID
+        CustOrder.PartNumber = Me.PartNumber
+        CustOrder.Qty = Me.Qty
+        CustOrder.ItemReference = Me.ItemReference
+        CustOrder.Description = Me.Description
+        CustOrder.Serial = Me.Serial
+        CustOrder.Status = Me.Status
+        CustOrder.CompleteDate = Me.CompleteDate
+        CustOrder.Notes = Me.Notes
+        CustOrder.DateAdded = Me.DateAdded
+        CustOrder.LastAccessed = Me.LastAccessed
 
-        Return SOrderMstr
+        Return CustOrder
     End Function
 End Class

@@ -36,7 +36,7 @@ Public Class RFIDTagReadInfoResponse
 	''' <summary>
 	''' This returns 0 when the list is Nothing, as it is after the parameterless constructor.
 	''' </summary>
-	Public Function NumberOfEmployees() As Integer
+	Public Function NumberOfTagReads() As Integer
 		If (RFIDTagReadInfoList Is Nothing) Then Return 0
 		Return RFIDTagReadInfoList.Count
 	End Function
