@@ -13,7 +13,7 @@ Public Class BarcodeEngine
     ''' Every command shares these as its out XML and status. Each call overwrites them, so read
     ''' them only straight after the call that set them.
     ''' </summary>
-    Private sErrorSsage As String
+    Private sOutXml As String
     Private iStatus As Integer
     Private m_imgScanToConnect As Image
 
@@ -67,8 +67,7 @@ Public Class BarcodeEngine
 
         ' Each step runs only if the one before succeeded. Topology also needs the open flag
         ' that OpenScanner sets.
-        Dim blnSuccess As Boolean = False
-        blnSuccess = OpenScanner()
+        Dim blnSuccess As Boolean = OpenScanner()
         If blnSuccess Then blnSuccess = SubscribeEvents()
         If blnSuccess Then blnSuccess = GetDeviceTopology()
 
@@ -84,8 +83,7 @@ Public Class BarcodeEngine
     Public Function ChangeScannerHostMode(ScannerID As Integer, ScannerMode As USBHostMode, Silent As Boolean, Permanent As Boolean) As Boolean
         Try
             Dim c As New CMDDeviceSwitchHostMode(ScannerID, ScannerMode, Silent, Permanent)
-            Dim XMLIn As String = c.GetXml
-            m_CoreScanner.ExecCommand(6200, XMLIn, sErrorSsage, iStatus)
+            m_CoreScanner.ExecCommand(6200, c.GetXml, sOutXml, iStatus)
         Catch ex As Exception
             ' Forcing a non-zero status makes any exception come back as False.
             iStatus = 1
@@ -97,10 +95,9 @@ Public Class BarcodeEngine
     Public Function UpdateScanToConnectImage(Prot As CMDGetPairingBarcode.Protocol, dOption As CMDGetPairingBarcode.DefaultOption, Size As CMDGetPairingBarcode.ImageSize) As Boolean
         Try
             Dim c As New CMDGetPairingBarcode(Prot, dOption, Size)
-            Dim XMLIn As String = c.GetXml
             ' The image is not returned here. ScanToConnectImage and ScanToConnectImageRefresh
             ' change only when GotImage receives one, so True reports only the command status.
-            m_CoreScanner.ExecCommand(1005, XMLIn, sErrorSsage, iStatus)
+            m_CoreScanner.ExecCommand(1005, c.GetXml, sOutXml, iStatus)
         Catch ex As Exception
             iStatus = 1
             AppLogger.LogMsg(LogLevel.ERR1, "excGetScanToPairImage", ex)
@@ -141,9 +138,7 @@ Public Class BarcodeEngine
     Public Function SetAction(ScannerId As Integer, Action As ActionCommand) As Boolean
         Try
             Dim setActionCmd As New CMDSetAction(ScannerId, Action)
-            Dim xmlin As String = setActionCmd.GetXml
-
-            m_CoreScanner.ExecCommand(6000, xmlin, sErrorSsage, iStatus)
+            m_CoreScanner.ExecCommand(6000, setActionCmd.GetXml, sOutXml, iStatus)
 
         Catch ex As Exception
             iStatus = 1
@@ -154,22 +149,20 @@ Public Class BarcodeEngine
 #Region "Device Interaction"
 
     Public Function GetDeviceTopology() As Boolean
-        Dim tpReqRev As New CMDGetDeviceTopology
-        Dim NumOfScanners As Short = 0
-        Dim ScannerList(254) As Integer
+        Dim topologyRequest As New CMDGetDeviceTopology
         If m_isOpen Then
             Try
-                m_CoreScanner.ExecCommand(5006, tpReqRev.GetXml, sErrorSsage, iStatus)
+                m_CoreScanner.ExecCommand(5006, topologyRequest.GetXml, sOutXml, iStatus)
                 ' The out string of ExecCommand carries the response XML, so it is parsed here
                 ' as the topology.
-                Dim _Topol As ScannerTopology = Utility.XmlHelper.XmlDeserialize(Of ScannerTopology)(sErrorSsage)
+                Dim topology As ScannerTopology = Utility.XmlHelper.XmlDeserialize(Of ScannerTopology)(sOutXml)
                 ' The list is rebuilt from scratch and every scanner raises a connect,
                 ' including ones already known, so handlers see repeat connects on each
                 ' refresh. A duplicate ScannerId makes Add throw: the list stays partly
                 ' filled, events for earlier scanners have already been raised, and the method
                 ' returns False.
                 m_ConnectedScanners.Clear()
-                For Each s As Scanner In _Topol.FirstTier.scanners
+                For Each s As Scanner In topology.FirstTier.scanners
                     m_ConnectedScanners.Add(s.ScannerId, s)
                     RaiseEvent ScannerConnectionChange(s, True)
                 Next
@@ -184,9 +177,7 @@ Public Class BarcodeEngine
         If m_isOpen Then
             Try
                 Dim sdc As New CMDScannerID(ScannerId)
-                Dim xmlin As String = Utility.XmlHelper.XmlSerialize(Of CMDScannerID)(sdc)
-
-                m_CoreScanner.ExecCommand(CmdID, xmlin, sErrorSsage, iStatus)
+                m_CoreScanner.ExecCommand(CmdID, Utility.XmlHelper.XmlSerialize(Of CMDScannerID)(sdc), sOutXml, iStatus)
             Catch ex As Exception
                 iStatus = 1
                 AppLogger.LogMsg(LogLevel.ERR1, "excExecuteSimpleCommand", ex)
@@ -201,9 +192,9 @@ Public Class BarcodeEngine
         ' Calling this again while open does nothing and returns True. m_isOpen becomes true
         ' only on a zero status.
         If m_isOpen Then Return True
-        Dim eventNeeds() As Short = {1}
+        Dim scannerTypes() As Short = {1}
         Try
-            m_CoreScanner.Open(0, eventNeeds, 1, iStatus)
+            m_CoreScanner.Open(0, scannerTypes, 1, iStatus)
             m_isOpen = iStatus = 0
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.ERR1, "excOpenScanner", ex)
@@ -235,8 +226,7 @@ Public Class BarcodeEngine
         EventReg.cmdArgs.Add(CoreScannerConstants.MSG_IMAGE)
 
         Try
-            Dim XMLIn As String = Utility.XmlHelper.XmlSerialize(Of CMDRegisterForEvents)(EventReg)
-            m_CoreScanner.ExecCommand(1001, XMLIn, sErrorSsage, iStatus)
+            m_CoreScanner.ExecCommand(1001, Utility.XmlHelper.XmlSerialize(Of CMDRegisterForEvents)(EventReg), sOutXml, iStatus)
         Catch ex As Exception
             iStatus = 1
             AppLogger.LogMsg(LogLevel.ERR1, "excSubscribeEvents", ex)
@@ -248,8 +238,8 @@ Public Class BarcodeEngine
         Dim ScannerList(254) As Integer
         If m_isOpen Then
             Try
-                m_CoreScanner.GetScanners(NumOfScanners, ScannerList, sErrorSsage, iStatus)
-                Dim slist As ScannersList = Utility.XmlHelper.XmlDeserialize(Of ScannersList)(sErrorSsage)
+                m_CoreScanner.GetScanners(NumOfScanners, ScannerList, sOutXml, iStatus)
+                Dim slist As ScannersList = Utility.XmlHelper.XmlDeserialize(Of ScannersList)(sOutXml)
                 m_ConnectedScanners.Clear()
                 For Each s As Scanner In slist
                     m_ConnectedScanners.Add(s.ScannerId, s)
@@ -301,7 +291,7 @@ Public Class BarcodeEngine
             AppLogger.LogMsg(LogLevel.ERR1, "excGotPnPEvent", ex)
         End Try
     End Sub
-    Private Sub GotBarCodeData(EventID As Short, ByRef pEventInXML As String)
+    Private Sub GotBarCodeData(eventType As Short, ByRef pEventInXML As String)
         Try
             Dim bcEvent As BarCodeDataEvent = Utility.XmlHelper.XmlDeserialize(Of BarCodeDataEvent)(pEventInXML)
             If bcEvent IsNot Nothing Then
@@ -314,7 +304,7 @@ Public Class BarcodeEngine
         End Try
 
     End Sub
-    Private Sub GotImage(EventType As Short, ScannerID As Integer, Datatype As Short, ByRef pImageData As Object, ByRef pEventInXML As String)
+    Private Sub GotImage(EventType As Short, size As Integer, imageFormat As Short, ByRef pImageData As Object, ByRef pEventInXML As String)
         ' The memory stream is deliberately left open, because GDI+ needs the stream behind
         ' Image.FromStream to stay alive for as long as the image is used. Event types other
         ' than 1 are ignored and leave the current image unchanged.

@@ -82,8 +82,8 @@ Public Class BarcodeScanData
 
   Public Function BarcodeData() As String
     Dim str As String = ""
-    For Each tmp As String In datalabel.Split(" "c)
-      If (String.IsNullOrEmpty(tmp)) Then
+    For Each token As String In datalabel.Split(" "c)
+      If (String.IsNullOrEmpty(token)) Then
         ' The first empty token ends decoding, so a double or trailing space drops everything
         ' after it. A null datalabel throws before the loop starts.
         Exit For
@@ -93,7 +93,7 @@ Public Class BarcodeScanData
       ' Each space-separated token of datalabel is read as a hexadecimal character code, so "41
       ' 42 43" becomes "ABC". A non-hex token throws FormatException, and a code above 65535
       ' makes ChrW throw.
-      str = str & ChrW(Convert.ToInt32(tmp, 16))
+      str = str & ChrW(Convert.ToInt32(token, 16))
     Next
 
     Return str
@@ -129,7 +129,7 @@ End Class
 ''' ----------------------------------------------------------------------------------------------------------------------------------
 <XmlRoot("scanners")>
 Public Class ScannersList
-  Inherits List(Of scanner)
+  Inherits List(Of Scanner)
 End Class    'ScannersList
 
 
@@ -161,7 +161,7 @@ Public Class ScannerPNPArguments
   ''' </summary>
   <XmlArray("scanners")>
   <XmlArrayItem("scanner")>
-  Public scanners As List(Of scanner)
+  Public scanners As List(Of Scanner)
   Public status As Integer
 
 #Region " READONLY PROPETIES "
