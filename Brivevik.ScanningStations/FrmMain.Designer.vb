@@ -487,7 +487,7 @@ Partial Class FrmMain
         '
         'PictureBox2
         '
-        Me.PictureBox2.Image = Global.Brivevik.ScanningStations.My.Resources.Resources.renletro_72553f8f6f61367528f00422928013c0
+        Me.PictureBox2.Image = Global.Brivevik.ScanningStations.My.Resources.Resources.RenleTroLogo
         Me.PictureBox2.Location = New System.Drawing.Point(1152, 13)
         Me.PictureBox2.Margin = New System.Windows.Forms.Padding(4)
         Me.PictureBox2.Name = "PictureBox2"

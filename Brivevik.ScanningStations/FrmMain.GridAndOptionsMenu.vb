@@ -55,7 +55,7 @@ Partial Public Class FrmMain
 
         Try
 
-            Dim mView As DevExpress.XtraGrid.Views.Grid.GridView =
+            Dim view As DevExpress.XtraGrid.Views.Grid.GridView =
                 CType(sender, DevExpress.XtraGrid.Views.Grid.GridView)
 
             ' Only the Finalize pass sets a value, so the SerNo footer comes from the order's
@@ -66,15 +66,15 @@ Partial Public Class FrmMain
                 If (e.Item.ToString <> "Sum") OrElse (e.GroupLevel <> 1) Then
 
                     If (e.Item.ToString = "SerNo") AndAlso (e.GroupLevel = 1) Then
-                        Dim key As Object = mView.GetRowCellValue(e.RowHandle, "IsEmpty")
+                        Dim key As Object = view.GetRowCellValue(e.RowHandle, "IsEmpty")
                         If (TypeOf key Is String) AndAlso (key = "No") Then
-                            Dim partNo As Object = mView.GetRowCellValue(e.RowHandle, "PartNo")
+                            Dim partNo As Object = view.GetRowCellValue(e.RowHandle, "PartNo")
 
                             ' A part missing from the dictionary shows a blank footer instead of
                             ' 0. For example, if "A100" has ExpectedCount 4, its footer shows 4.
                             If (TypeOf partNo Is String) AndAlso dictPartCounters.ContainsKey(CType(partNo, String)) Then
-                                Dim mPart As PartAndCounter = dictPartCounters(CType(partNo, String))
-                                e.TotalValue = mPart.partCount.ExpectedCount
+                                Dim partCounter As PartAndCounter = dictPartCounters(CType(partNo, String))
+                                e.TotalValue = partCounter.partCount.ExpectedCount
                             Else
                                 e.TotalValue = ""
                             End If
@@ -82,7 +82,7 @@ Partial Public Class FrmMain
 
                     Else
                         If (e.Item.ToString = "SerNo") AndAlso (e.GroupLevel = 0) Then
-                            Dim key As Object = mView.GetRowCellValue(e.RowHandle, "IsEmpty")
+                            Dim key As Object = view.GetRowCellValue(e.RowHandle, "IsEmpty")
                             If (TypeOf key Is String) AndAlso (key = "No") Then
                                 ' The top-level group shows the expected tag count for the whole
                                 ' order, not the number of rows.
@@ -154,8 +154,7 @@ Partial Public Class FrmMain
         'Set X-CSRFToken header
         Dim current_time As DateTime = DateTime.ParseExact(GetString(5178), "yyyy-MM-ddTHH:mm:ss", CultureInfo.InvariantCulture)
 
-        Dim X_CSRFToken As String = current_time.ToString("CSRF_TOKEN_FORMAT")
-        requestMessage.Headers.Add("X-CSRFToken", X_CSRFToken)
+        requestMessage.Headers.Add("X-CSRFToken", current_time.ToString("CSRF_TOKEN_FORMAT"))
 
         ' Send the request and get the response
         Dim responseMessage = Client.SendAsync(requestMessage).GetAwaiter().GetResult()
@@ -217,7 +216,6 @@ Partial Public Class FrmMain
             Dim passwordEntered As Boolean
             Dim SavedCoreEndPointName As String
             Dim SavedStationName As String
-            Dim SavedView_Font_Size As String
 
             If mOrderInProgress Then
 
@@ -327,9 +325,8 @@ Partial Public Class FrmMain
 
 
                 'Re-draw GridView1 with the value of the View Font Size config setting
-                SavedView_Font_Size = App.Configuration.View_Font_Size
                 ' Font sizes map to 11, 13 or 15 points, and any other value falls back to 13.
-                Select Case SavedView_Font_Size
+                Select Case App.Configuration.View_Font_Size
                     Case GetString(3326)
                         FontSize = 11
 
@@ -426,16 +423,16 @@ Partial Public Class FrmMain
             ' Group rows have negative handles and are left alone; only data rows are checked.
             If e.RowHandle >= 0 Then
 
-                Dim columns_SerialNo As Object = view.GetRowCellValue(e.RowHandle, "SerNo")
-                Dim columns_CheckExpectedValueColumn As Object = view.GetRowCellValue(e.RowHandle, "IsEmpty")
+                Dim serialNoCell As Object = view.GetRowCellValue(e.RowHandle, "SerNo")
+                Dim isEmptyCell As Object = view.GetRowCellValue(e.RowHandle, "IsEmpty")
 
                 ' SetRowCellValue changes the bound data, not just the drawn cell, so a cleared
                 ' serial number stays blank after the row is repainted.
-                If (TypeOf columns_CheckExpectedValueColumn Is String) AndAlso
-                    (TypeOf columns_SerialNo Is String) AndAlso
-                    (Not CallByName(columns_CheckExpectedValueColumn, GetString(4582), CallType.Method, "No")) AndAlso
-                    (Not IsDBNull(columns_SerialNo)) AndAlso
-                    (Not columns_SerialNo Is Nothing) Then
+                If (TypeOf isEmptyCell Is String) AndAlso
+                    (TypeOf serialNoCell Is String) AndAlso
+                    (Not CallByName(isEmptyCell, GetString(4582), CallType.Method, "No")) AndAlso
+                    (Not IsDBNull(serialNoCell)) AndAlso
+                    (Not serialNoCell Is Nothing) Then
 
                     'The scanned part is not expected, so change the value of serial number to blank since serial number means nothing for a part that is not expected and we don't care about the serial number in most instances.
                     view.SetRowCellValue(e.RowHandle, "SerNo", "")
@@ -462,9 +459,7 @@ Partial Public Class FrmMain
         Try
 
             Dim view As GridView = CType(c, GridView)
-            Dim mFont As New System.Drawing.Font(view.PaintAppearance.GroupRow.Font.FontFamily, FontSize, FontStyle.Regular)
-
-            e.Appearance.Font = mFont
+            e.Appearance.Font = New System.Drawing.Font(view.PaintAppearance.GroupRow.Font.FontFamily, FontSize, FontStyle.Regular)
 
             If GridView1.IsGroupRow(e.RowHandle) Then
 

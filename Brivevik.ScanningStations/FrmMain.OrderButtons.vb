@@ -519,9 +519,7 @@ Partial Public Class FrmMain
 
             Using pw As New FrmEnterPassword()
 
-                Dim res As DialogResult = pw.ShowDialog
-
-                If res = System.Windows.Forms.DialogResult.OK Then
+                If pw.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     ' This is an exact string compare, so the stored value must be in the same
                     ' form that EncryptStringSHA256 produces.
                     If (RenleTro.Utility.Security.EncryptStringSHA256(pw.Password) = EncryptedValidPassword) Then

@@ -256,11 +256,10 @@ Partial Public Class FrmMain
 
                     ReaderConnectionStatusWasConnected = True
                     ReaderNotFound = False
-                    Dim EventString As String = "Scanning Station " & App.Configuration.StationName & " connected to RFID reader."
                     ' Event ID 3 marks a connect and ID 4 a failure to connect, so the two can be
                     ' filtered apart in the Windows event log.
                     EventLog.WriteEntry(elog.Source,
-                                        EventString, EventLogEntryType.Information, 3)
+                                        "Scanning Station " & App.Configuration.StationName & " connected to RFID reader.", EventLogEntryType.Information, 3)
                 Else
 
                     ' While ReaderNotFound is set, disconnect events are ignored completely: no
@@ -282,10 +281,8 @@ Partial Public Class FrmMain
                             ReaderConnectionStatusWasConnected = False
                             AppLogger.LogMsg(LogLevel.Info, "tmrReaderStartupExpire.Enabled -->", ReaderConnectionStatusWasConnected.ToString)
                         End If
-                        Dim EventString As String = "Scanning Station " & App.Configuration.StationName & " cannot connect to RFID reader."
-
                         EventLog.WriteEntry(elog.Source,
-                                            EventString, EventLogEntryType.Information, 4)
+                                            "Scanning Station " & App.Configuration.StationName & " cannot connect to RFID reader.", EventLogEntryType.Information, 4)
                     End If
                 End If
             End If

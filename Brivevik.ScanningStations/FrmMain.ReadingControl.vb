@@ -144,27 +144,27 @@ Partial Public Class FrmMain
         End Try
     End Sub
 
-    Private Sub EnableDisableInput(ByVal c As Boolean)
+    Private Sub EnableDisableInput(ByVal enable As Boolean)
         Try
-            oskbBarcode.Visible = c
-            txtBarcode.Visible = c
-            lblBarcode.Visible = c
-            btnLookup.Visible = c
+            oskbBarcode.Visible = enable
+            txtBarcode.Visible = enable
+            lblBarcode.Visible = enable
+            btnLookup.Visible = enable
             ' When flat file reading is off in the configuration, this button's visibility is left
             ' as it is.
             If App.Configuration.EnableFlatFileReading Then
-                btnFlatFile.Visible = c
+                btnFlatFile.Visible = enable
             End If
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.Error, "Unable to enable or disable input labels [{0}]", ex)
         End Try
     End Sub
 
-    Private Sub EnableDisableReader(ByVal c As Boolean)
+    Private Sub EnableDisableReader(ByVal enable As Boolean)
         Try
             ' The label colours act as the connection state here, and mCoreConnected must also be
-            ' set. When c is False and both labels are green, nothing happens.
-            If c = True And lblReaderStatus.BackColor = Color.LimeGreen AndAlso mCoreConnected Then
+            ' set. When enable is False and both labels are green, nothing happens.
+            If enable = True And lblReaderStatus.BackColor = Color.LimeGreen AndAlso mCoreConnected Then
                 '=====================================================================
                 ' Enable the flag to allow free scanning on a regular screen
                 '=====================================================================

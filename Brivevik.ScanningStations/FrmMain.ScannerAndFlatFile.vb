@@ -9,7 +9,7 @@ Partial Public Class FrmMain
   Inherits System.Windows.Forms.Form
 
   'Variables for scanner support
-  Private mDefaultBarcodeScanner As scanner
+  Private mDefaultBarcodeScanner As Scanner
   Private mBarcodeRepeaterSerialConnection As SerialConnection
 
   ' Required by the Windows Form Designer
@@ -29,9 +29,7 @@ Partial Public Class FrmMain
       ElseIf isConnected = False And Me.lblBarcodeStatus.BackColor <> Color.Red Then
         ActivityLogger.Log("Scanner: Disconnected")
       End If
-      Dim barcodeText As String = String.Format("Scanner: {0}", If(isConnected, "Connected", "Disconnected"))
-
-      Me.lblBarcodeStatus.Text = barcodeText
+      Me.lblBarcodeStatus.Text = String.Format("Scanner: {0}", If(isConnected, "Connected", "Disconnected"))
       Me.lblBarcodeStatus.ForeColor = If(isConnected, Color.Black, Color.White)
       Me.lblBarcodeStatus.BackColor = If(isConnected, Color.LimeGreen, Color.Red)
 
@@ -40,7 +38,7 @@ Partial Public Class FrmMain
     End Try
   End Sub
 
-  Private Sub ScannerConnectionChanged(ByVal scanner As scanner, ByVal isConnected As Boolean)
+  Private Sub ScannerConnectionChanged(ByVal scanner As Scanner, ByVal isConnected As Boolean)
 
     Try
       If InvokeRequired Then
@@ -126,8 +124,7 @@ Partial Public Class FrmMain
     Try
 
 
-      Dim dateUsed As DateTime = DateTime.Now
-      Dim dateAsText As String = dateUsed.ToString("yyyy-MM-dd")
+      Dim dateAsText As String = DateTime.Now.ToString("yyyy-MM-dd")
 
       ' Only today's file is looked for, named "Export yyyy-MM-dd.csv".
       Dim fileName As String = "Export " & dateAsText & ".csv"
@@ -159,7 +156,6 @@ Partial Public Class FrmMain
         Me.dictPartCounters.Clear()
 
         Me.lstSalesOrderDetls = New List(Of SalesOrderDetl) ' keep them here maybe only to make it faster
-        Dim sOMstr As New SalesOrderMstr ' re-use the same object
 
         ' Expected layout: a line "SO:<id>" starts a section, followed by "part,qty" lines until
         ' the next "SO:" line. For example, "SO: 1234" then "AB-7, 5" adds part "AB-7" with Qty 5.
@@ -169,7 +165,6 @@ Partial Public Class FrmMain
           If line.StartsWith("SO:") Then ' This is a sales order line
             ' The id comparison is exact and case-sensitive after trimming.
             If line.Substring("SO:".Length).Trim() = soId Then
-              sOMstr.SalesOrderID = line.Substring("SO:".Length).Trim()
               readParts = True
             Else
               readParts = False

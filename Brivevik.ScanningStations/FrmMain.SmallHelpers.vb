@@ -52,7 +52,7 @@ Partial Public Class FrmMain
         If Not Show Then EnableAndStartNewScan()
     End Sub
 
-    Private Sub FinsishStartupSetScanButtonState(Enabled As Boolean)
+    Private Sub FinishStartupSetScanButtonState(Enabled As Boolean)
         btnReset.Enabled = Enabled
     End Sub
 

@@ -19,7 +19,7 @@ Partial Public Class FrmMain
     Private mCoreCtrl As CoreClientControl
 
     '--- Barcode scanner
-    Private mScanner As scanner
+    Private mScanner As Scanner
 
     '--- Serial port for the flatfile
     Private mSerialPort As RenleTro.Communications.SerialConnection
@@ -483,7 +483,7 @@ Partial Public Class FrmMain
 
                 ' Every connected scanner is switched to keyboard wedge and enabled, while
                 ' mScanner keeps only the last one in the enumeration.
-                For Each scannerFound As scanner In mBarcodeEngine.ConnectedScanners
+                For Each scannerFound As Scanner In mBarcodeEngine.ConnectedScanners
 
                     mBarcodeScanner = scannerFound
 
@@ -508,7 +508,7 @@ Partial Public Class FrmMain
 
     '----[ HandleBarcodeRead ]----------------------------------------------------------------------------------------------------------
 
-    Private Sub cbBarcodeRead(ByVal scanner As scanner, ByVal scandata As BarcodeScanData)
+    Private Sub cbBarcodeRead(ByVal scanner As Scanner, ByVal scandata As BarcodeScanData)
 
         Try
             If Me.InvokeRequired Then

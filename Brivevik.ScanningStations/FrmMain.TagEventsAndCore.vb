@@ -53,8 +53,8 @@ Partial Public Class FrmMain
             Else
                 For Each item As TagActivity In e
 
-                    ' Tag keeps the full hex string for the rest of this iteration.
-                    Tag = item.EPCTag.GetHexStringFull()
+                    ' tagHex keeps the full hex string for the rest of this iteration.
+                    Dim tagHex As String = item.EPCTag.GetHexStringFull()
                     ' Only tags starting with one of these two prefixes are processed; all others
                     ' go to the warning log below.
                     If item.EPCTag.GetHexStringFull.StartsWith(DOOO0OO00(-92, 59654, 59675, 59662, 59678)) _
@@ -62,13 +62,13 @@ Partial Public Class FrmMain
 
                         ' A tag that isTagInList reports is skipped before AddTag, the dwell list
                         ' or the count see it again.
-                        If mTagMgr.isTagInList(Tag) Then
+                        If mTagMgr.isTagInList(tagHex) Then
                             Continue For
                         End If
 
-                        Dim status As TagManager.TagStatus = mTagMgr.AddTag(Tag)
+                        Dim status As TagManager.TagStatus = mTagMgr.AddTag(tagHex)
                         ' The tag enters the dwell list whatever status AddTag returned.
-                        EPCList.Add(Tag)
+                        EPCList.Add(tagHex)
 
                         If status = TagManager.TagStatus.[New] Then
 
@@ -82,7 +82,7 @@ Partial Public Class FrmMain
                                 ' fails.
                                 aTagActivity.Add(item)
 
-                                brivevikTag = Brivevik96.TryConvertTagHexToBrivevik96(Tag)
+                                brivevikTag = Brivevik96.TryConvertTagHexToBrivevik96(tagHex)
                                 If brivevikTag IsNot Nothing Then
 
                                     ' Stopping and re-enabling restarts the interval, so
@@ -108,7 +108,7 @@ Partial Public Class FrmMain
                                 End If
                             Else
                                 'we are trying to add a new part 
-                                brivevikTag = Brivevik96.TryConvertTagHexToBrivevik96(Tag)
+                                brivevikTag = Brivevik96.TryConvertTagHexToBrivevik96(tagHex)
                                 If brivevikTag IsNot Nothing Then
                                     Dim exists As Boolean = False
 
@@ -153,8 +153,8 @@ Partial Public Class FrmMain
 
                         End If
                     Else
-                        ActivityLogger.Log(DOOO0OO00(-10, 59984, 59927, "sc_dfRWfFa6pTr", 59981) + Tag)
-                        AppLogger.LogMsg(LogLevel.Warning, DOOO0OO00(23, 60000, "sc_dfRWfFa6pTr", 59996, 59996), Tag)
+                        ActivityLogger.Log(DOOO0OO00(-10, 59984, 59927, "sc_dfRWfFa6pTr", 59981) + tagHex)
+                        AppLogger.LogMsg(LogLevel.Warning, DOOO0OO00(23, 60000, "sc_dfRWfFa6pTr", 59996, 59996), tagHex)
                     End If
 
                 Next
@@ -291,7 +291,7 @@ Partial Public Class FrmMain
 
                     ' The scan button is enabled only when the reader is also connected.
                     If mRFIDCtrl IsNot Nothing AndAlso mRFIDCtrl_isConnected Then
-                        FinsishStartupSetScanButtonState(True)
+                        FinishStartupSetScanButtonState(True)
                     End If
 
                     Dim eventMessageSuccess As String = DOOO0OO00(51, 60647, 60388, 60652, 60666) & App.Configuration.StationName & DOOO0OO00(62, 60662, 60658, 60650, 60698)
@@ -305,7 +305,7 @@ Partial Public Class FrmMain
                     lblCoreStatus.BackColor = Color.Red
                     lblCoreStatus.ForeColor = Color.White
                     ActivityLogger.Log(DOOO0OO00(49, 60560, "sc_dfRWfFa6pTr", 60657, 60604))
-                    FinsishStartupSetScanButtonState(False) '' may want to disable the start station button because we can not validate credentials
+                    FinishStartupSetScanButtonState(False) '' may want to disable the start station button because we can not validate credentials
                     Dim eventMessageFailure = DOOO0OO00(27, 60280, 60383, 60234, 60266) & App.Configuration.StationName & DOOO0OO00(42, 60687, 60252, 60225, 60266)
                     EventLog.WriteEntry(elog.Source, eventMessageFailure, EventLogEntryType.Information, 2)
                 End If
@@ -350,10 +350,10 @@ Partial Public Class FrmMain
                     RetrieveParts()
                     ' On connect the scan button is enabled without checking the reader, unlike
                     ' the sign-in path.
-                    FinsishStartupSetScanButtonState(True)
+                    FinishStartupSetScanButtonState(True)
 
                 Else
-                    FinsishStartupSetScanButtonState(False)
+                    FinishStartupSetScanButtonState(False)
                     If lblCoreStatus.BackColor <> Color.Red Then
                         ActivityLogger.Log(DOOO0OO00(1, 60560, "sc_dfRWfFa6pTr", 60657, 60604))
                     End If

@@ -5,7 +5,7 @@ Imports RenleTro.Entities
 Imports RenleTro.Brivevik.Core
 Imports RenleTro.Logger
 Imports RenleTro.RFID.Impinj
-Imports Brivevik.ScanningStations.frmMain
+Imports Brivevik.ScanningStations.FrmMain
 Imports RenleTro.Utilities
 Imports RenleTro.Windows.Forms
 Imports RenleTro.Zebra.BarcodeScanner.SocketScanner
@@ -37,30 +37,30 @@ Partial Public Class FrmMain
                     Dim hexString As String = etag.EPCTag.GetHexStringFull()
                     brivevik96Tag = Brivevik96.TryConvertTagHexToBrivevik96(hexString)
                     If Not brivevik96Tag Is Nothing Then
-                        Dim logMe As Observation = New Observation
-                        Dim fftmp As DataRow
-                        fftmp = dtaTagList.NewRow()
+                        Dim logMe As Observation
+                        Dim tagRow As DataRow
+                        tagRow = dtaTagList.NewRow()
                         Dim partDescription As String
-                        Dim Myreturncode As String
+                        Dim partNumber As String
                         If Me.MasterPartDictionary.ContainsKey(brivevik96Tag.ItemReference) Then
                             Dim apart As Part = MasterPartDictionary(brivevik96Tag.ItemReference)
-                            Myreturncode = apart.PartNumber
+                            partNumber = apart.PartNumber
                             partDescription = apart.Description
                         Else
                             ' An item reference that is not in the master dictionary gets this
                             ' placeholder. Outside EmptySalesOrder mode it falls into the
                             ' unexpected branch unless the expected list holds that key.
-                            Myreturncode = "NoPartNumberAtASN"
+                            partNumber = "NoPartNumberAtASN"
                             partDescription = ""
                         End If
                         ' An observation is built only when the hex string, station name and
                         ' antenna are all present. Otherwise the tag still goes through the grid
                         ' logic but is not sent.
-                        If Not String.IsNullOrWhiteSpace(CStr(brivevik96Tag.GetHexStringFull())) AndAlso Not String.IsNullOrWhiteSpace(CStr(App.Configuration.StationName)) AndAlso Not (IsNothing(etag.Antenna)) Then
+                        If Not String.IsNullOrWhiteSpace(brivevik96Tag.GetHexStringFull()) AndAlso Not String.IsNullOrWhiteSpace(App.Configuration.StationName) AndAlso Not (IsNothing(etag.Antenna)) Then
                             If Not lstSalesOrderDetls Is Nothing Then
-                                logMe = New Observation(Now, brivevik96Tag.GetHexStringFull(), "", CInt(etag.RSSI.ToString), Myreturncode, brivevik96Tag.ItemReference.ToString, brivevik96Tag.CompanyPrefix.ToString, Me.lblSalesOrder.Text, "", App.Configuration.StationName, etag.Antenna, Observation.ObservationType.Visibility, "", 0, "")
+                                logMe = New Observation(Now, brivevik96Tag.GetHexStringFull(), "", CInt(etag.RSSI), partNumber, brivevik96Tag.ItemReference.ToString, brivevik96Tag.CompanyPrefix.ToString, Me.lblSalesOrder.Text, "", App.Configuration.StationName, etag.Antenna, Observation.ObservationType.Visibility, "", 0, "")
                             Else
-                                logMe = New Observation(Now, brivevik96Tag.GetHexStringFull(), "", CInt(etag.RSSI.ToString), Myreturncode, brivevik96Tag.ItemReference.ToString, brivevik96Tag.CompanyPrefix.ToString, "EmptySalesOrder", "", App.Configuration.StationName, etag.Antenna, Observation.ObservationType.Visibility, "", 0, "")
+                                logMe = New Observation(Now, brivevik96Tag.GetHexStringFull(), "", CInt(etag.RSSI), partNumber, brivevik96Tag.ItemReference.ToString, brivevik96Tag.CompanyPrefix.ToString, "EmptySalesOrder", "", App.Configuration.StationName, etag.Antenna, Observation.ObservationType.Visibility, "", 0, "")
                             End If
                         Else
                             'I don't like logging here.
@@ -71,8 +71,8 @@ Partial Public Class FrmMain
                         ' ScannerMode nor EmptySalesOrder, none of the branches below run. No grid
                         ' row is added, but the observation is still sent.
                         If Me.lstSalesOrderDetls IsNot Nothing AndAlso mSysState <> SysState.ScannerMode AndAlso mSysState <> SysState.EmptySalesOrder Then
-                            If Me.dictPartCounters.ContainsKey(Myreturncode) Then
-                                Dim foundAPart As PartAndCounter = Me.dictPartCounters.Item(Myreturncode)
+                            If Me.dictPartCounters.ContainsKey(partNumber) Then
+                                Dim foundAPart As PartAndCounter = Me.dictPartCounters.Item(partNumber)
                                 ' Only reads up to the expected quantity count toward
                                 ' numCorrectTagsFound. Later reads of the same part number still
                                 ' raise FoundCount, so the grid can show more found than expected.
@@ -81,14 +81,14 @@ Partial Public Class FrmMain
                                     foundAPart.partCount.FoundCount += 1
 
                                     'update the quantity expected and the quantity found.
-                                    fftmp("MatchKlugeTHISis") = "MatchKlugeTHISis" & expectedInLastConfig.ToString
-                                    fftmp("found") = 1
-                                    fftmp("expected") = 1
-                                    fftmp("PartNumber") = Myreturncode
-                                    fftmp("Description") = partDescription
-                                    fftmp("epc") = hexString
-                                    dtaTagList.Rows.Add(fftmp)
-                                    AppLogger.LogMsg(LogLevel.Success, "Tag: " & hexString.ToString & " -- Validated on sales order as Part Number: " & Myreturncode & " Description: " & partDescription & ".")
+                                    tagRow("MatchKlugeTHISis") = "MatchKlugeTHISis" & expectedInLastConfig.ToString
+                                    tagRow("found") = 1
+                                    tagRow("expected") = 1
+                                    tagRow("PartNumber") = partNumber
+                                    tagRow("Description") = partDescription
+                                    tagRow("epc") = hexString
+                                    dtaTagList.Rows.Add(tagRow)
+                                    AppLogger.LogMsg(LogLevel.Success, "Tag: " & hexString & " -- Validated on sales order as Part Number: " & partNumber & " Description: " & partDescription & ".")
                                     If logMe IsNot Nothing Then
                                         logMe.Status = "expected"
                                     End If
@@ -96,14 +96,14 @@ Partial Public Class FrmMain
                                     foundAPart.partCount.FoundCount += 1
                                     unexpectedTagInField = True
                                     showMessage(" Unexpected tag in field", Color.Red, 30)
-                                    fftmp("MatchKlugeTHISis") = "MatchKlugeTHISis" & expectedInLastConfig.ToString
-                                    fftmp("PartNumber") = Myreturncode
-                                    fftmp("Description") = partDescription
-                                    fftmp("epc") = hexString.ToString()
-                                    fftmp("expected") = 0
-                                    fftmp("found") = 1
-                                    dtaTagList.Rows.Add(fftmp)
-                                    AppLogger.LogMsg(LogLevel.Success, "Unexpected Tag: " & hexString.ToString & " -- Validated on sales order as Part Number: " & Myreturncode & " Description: " & partDescription & ".")
+                                    tagRow("MatchKlugeTHISis") = "MatchKlugeTHISis" & expectedInLastConfig.ToString
+                                    tagRow("PartNumber") = partNumber
+                                    tagRow("Description") = partDescription
+                                    tagRow("epc") = hexString
+                                    tagRow("expected") = 0
+                                    tagRow("found") = 1
+                                    dtaTagList.Rows.Add(tagRow)
+                                    AppLogger.LogMsg(LogLevel.Success, "Unexpected Tag: " & hexString & " -- Validated on sales order as Part Number: " & partNumber & " Description: " & partDescription & ".")
                                     If logMe IsNot Nothing Then
                                         logMe.Status = "TooManyParts"
                                     End If
@@ -111,14 +111,14 @@ Partial Public Class FrmMain
                             Else
                                 unexpectedTagInField = True
                                 showMessage(" Unexpected tag in field", Color.Red, 30)
-                                fftmp("MatchKlugeTHISis") = "MatchKlugeTHISis" & expectedInLastConfig.ToString
-                                fftmp("PartNumber") = Myreturncode
-                                fftmp("Description") = partDescription
-                                fftmp("epc") = hexString.ToString
-                                fftmp("expected") = 0
-                                fftmp("found") = 1
-                                dtaTagList.Rows.Add(fftmp)
-                                AppLogger.LogMsg(LogLevel.Success, "Unexpected Tag: " & hexString.ToString & " -- Validated on sales order as Part Number: " & Myreturncode & " Description: " & partDescription & ".")
+                                tagRow("MatchKlugeTHISis") = "MatchKlugeTHISis" & expectedInLastConfig.ToString
+                                tagRow("PartNumber") = partNumber
+                                tagRow("Description") = partDescription
+                                tagRow("epc") = hexString
+                                tagRow("expected") = 0
+                                tagRow("found") = 1
+                                dtaTagList.Rows.Add(tagRow)
+                                AppLogger.LogMsg(LogLevel.Success, "Unexpected Tag: " & hexString & " -- Validated on sales order as Part Number: " & partNumber & " Description: " & partDescription & ".")
                                 If logMe IsNot Nothing Then
                                     logMe.Status = "TooManyParts"
                                 End If
@@ -127,34 +127,34 @@ Partial Public Class FrmMain
                                 logMe.Notes = "user has not clicked the stop tag-collection button"
                             End If
                         ElseIf mSysState = SysState.ScannerMode Then
-                            fftmp("MatchKlugeTHISis") = "SCANNER MODE"
-                            fftmp("PartNumber") = Myreturncode
-                            fftmp("Description") = partDescription
-                            fftmp("epc") = hexString.ToString()
-                            fftmp("expected") = 1
-                            fftmp("found") = 1
-                            dtaTagList.Rows.Add(fftmp)
+                            tagRow("MatchKlugeTHISis") = "SCANNER MODE"
+                            tagRow("PartNumber") = partNumber
+                            tagRow("Description") = partDescription
+                            tagRow("epc") = hexString
+                            tagRow("expected") = 1
+                            tagRow("found") = 1
+                            dtaTagList.Rows.Add(tagRow)
                             If logMe IsNot Nothing Then
                                 logMe.Notes = "Scanning single parts, not checking against Sales Orders."
                             End If
                         ElseIf mSysState = SysState.EmptySalesOrder Then
-                            If Me.dictPartCounters.ContainsKey(Myreturncode) Then
-                                Dim foundAPart As PartAndCounter = Me.dictPartCounters.Item(Myreturncode)
+                            If Me.dictPartCounters.ContainsKey(partNumber) Then
+                                Dim foundAPart As PartAndCounter = Me.dictPartCounters.Item(partNumber)
                                 foundAPart.partCount.FoundCount += 1
                             Else
                                 ' PartCount takes the found count first and the expected count
                                 ' second, so the first read of an unlisted part starts at found 1,
                                 ' expected 0.
-                                Dim foundAPart As New PartAndCounter(Myreturncode, New PartCount(1, 0))
+                                Dim foundAPart As New PartAndCounter(partNumber, New PartCount(1, 0))
                                 Me.dictPartCounters.Add(foundAPart.partNumber, foundAPart)
                             End If
-                            fftmp("MatchKlugeTHISis") = "MatchKlugeTHISis" & expectedInLastConfig.ToString
-                            fftmp("PartNumber") = Myreturncode
-                            fftmp("Description") = partDescription
-                            fftmp("epc") = hexString.ToString()
-                            fftmp("expected") = 1
-                            fftmp("found") = 1
-                            dtaTagList.Rows.Add(fftmp)
+                            tagRow("MatchKlugeTHISis") = "MatchKlugeTHISis" & expectedInLastConfig.ToString
+                            tagRow("PartNumber") = partNumber
+                            tagRow("Description") = partDescription
+                            tagRow("epc") = hexString
+                            tagRow("expected") = 1
+                            tagRow("found") = 1
+                            dtaTagList.Rows.Add(tagRow)
                             If logMe IsNot Nothing Then
                                 logMe.Notes = "Empty Sales Order -- Scanning parts, not checking against Sales Orders and no Sales Order is expected."
                             End If
@@ -164,8 +164,7 @@ Partial Public Class FrmMain
                         If logMe IsNot Nothing Then
                             ' Every observation is sent whatever its status or mode. A failed
                             ' store is only logged.
-                            Dim stored As Boolean = mClient.LogObservation(logMe)
-                            If stored = False Then
+                            If Not mClient.LogObservation(logMe) Then
                                 AppLogger.LogMsg(LogLevel.Warning, "unable to store tag {0}. not sure why.", logMe.EPCData)
                             Else
                                 AppLogger.LogMsg(LogLevel.Success, "tag observation successfully sent to care for storage. (associate to sales order) epc {0}", logMe.EPCData)
@@ -198,8 +197,7 @@ Partial Public Class FrmMain
                         sOrderMstr.TimeStamp = Date.Now
                         sOrderMstr.AssetQTY = numTagsExpected
                         Dim sales_Order_Response As CoreResponse = Nothing
-                        Dim upsert As Boolean = mClient.SalesOrderMstr_Upsert(sOrderMstr, sales_Order_Response)
-                        If upsert = False Then
+                        If Not mClient.SalesOrderMstr_Upsert(sOrderMstr, sales_Order_Response) Then
                             AppLogger.LogMsg(LogLevel.Warning, "a sales order failed to set it's complete time could not update uspert. error:" & sales_Order_Response.ErrMsg)
                         Else
                             AppLogger.LogMsg(LogLevel.Success, "sales order has been complete, setting the complete time." & Me.lblSalesOrder.Text)
@@ -278,8 +276,8 @@ Partial Public Class FrmMain
                         row("PartNumber") = detl.PartNumber
                         ' MasterPartDictionary is keyed by item reference, so the part number is
                         ' first mapped back to its item reference.
-                        If MasterPartDictionary.ContainsKey(extractAPartNumber(foundAPart.partNumber)) Then
-                            Dim masterPart As Part = MasterPartDictionary.Item(extractAPartNumber(foundAPart.partNumber))
+                        If MasterPartDictionary.ContainsKey(FindItemReference(foundAPart.partNumber)) Then
+                            Dim masterPart As Part = MasterPartDictionary.Item(FindItemReference(foundAPart.partNumber))
                             row("Description") = masterPart.Description
                         End If
 
@@ -308,7 +306,7 @@ Partial Public Class FrmMain
     ''' description where they differ. It returns Nothing when all four already match or when an
     ''' exception is caught.
     ''' </summary>
-    Private Function isValid(ByVal customerOrder As CustomerSalesOrder, ByVal orderDetl As SalesOrderDetl) As SalesOrderDetl
+    Private Function GetUpdatedDetl(ByVal customerOrder As CustomerSalesOrder, ByVal orderDetl As SalesOrderDetl) As SalesOrderDetl
         Try
             Dim changeMe As Boolean = False
             Dim rtn As SalesOrderDetl = orderDetl.Clone()
@@ -333,7 +331,7 @@ Partial Public Class FrmMain
             End If
             Return rtn
         Catch ex As Exception
-            AppLogger.LogMsg(LogLevel.Error, "Unhandled exception caught in isValid(). error: {0}", ex)
+            AppLogger.LogMsg(LogLevel.Error, "Unhandled exception caught in GetUpdatedDetl(). error: {0}", ex)
             Return Nothing
         End Try
     End Function
@@ -341,16 +339,16 @@ Partial Public Class FrmMain
     ''' Linear scan returning the item reference of the first part whose part number matches, or ""
     ''' when none does.
     ''' </summary>
-    Private Function extractAPartNumber(ByVal value As String) As String
+    Private Function FindItemReference(ByVal partNumber As String) As String
         Try
             For Each aPart As Part In MasterPartDictionary.Values
-                If aPart.PartNumber = value Then
+                If aPart.PartNumber = partNumber Then
                     Return aPart.ItemReference
                 End If
             Next
             Return ""
         Catch ex As Exception
-            AppLogger.LogMsg(LogLevel.Error, "Unhandled exception caught in extractAPartNumber(). error: {0}", ex)
+            AppLogger.LogMsg(LogLevel.Error, "Unhandled exception caught in FindItemReference(). error: {0}", ex)
             Return ""
         End Try
     End Function
@@ -360,7 +358,7 @@ Partial Public Class FrmMain
                 ' Reset only when details exist. With no details the previous size is kept.
                 partGridSize = 0
                 For Each detl In lstSalesOrderDetls
-                    If Me.MasterPartDictionary.ContainsKey(extractAPartNumber(detl.PartNumber)) = True Then
+                    If Me.MasterPartDictionary.ContainsKey(FindItemReference(detl.PartNumber)) = True Then
                         'next line of code is simply preperation of summary data, not the best practice, but it will work.
 
                         If Me.dictPartCounters.ContainsKey(detl.PartNumber) Then
@@ -368,8 +366,7 @@ Partial Public Class FrmMain
                             ' counter of the first of them.
                             Me.dictPartCounters(detl.PartNumber).partCount.ExpectedCount += detl.Qty
                         Else
-                            Dim aSOContext As New PartCount(0, detl.Qty)
-                            Dim aPartAndContext As New PartAndCounter(detl.PartNumber, aSOContext)
+                            Dim aPartAndContext As New PartAndCounter(detl.PartNumber, New PartCount(0, detl.Qty))
 
                             Me.dictPartCounters.Add(aPartAndContext.partNumber, aPartAndContext)
                         End If

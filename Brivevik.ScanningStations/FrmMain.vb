@@ -23,7 +23,7 @@ Partial Public Class FrmMain
   Public mCoreConnected As Boolean
   Private mCoreInitialized As Boolean
   Private mBarcodeEngine As RenleTro.Zebra.BarcodeEngine.BarcodeEngine
-  Private mBarcodeScanner As RenleTro.Zebra.BarcodeEngine.scanner
+  Private mBarcodeScanner As RenleTro.Zebra.BarcodeEngine.Scanner
   Private mBarcodeRepeater As RenleTro.Communications.SerialConnection
   Private bBarcodeProcessing As Boolean
   Private strLastBarcode As String
@@ -192,7 +192,7 @@ Partial Public Class FrmMain
       numTagsRead = 0
       numCorrectTagsFound = 0
 
-      FinsishStartupSetScanButtonState(False)
+      FinishStartupSetScanButtonState(False)
 
       lblMessage.Text = ""
 

@@ -36,13 +36,13 @@ Public Class FrmOptions
     ''' </summary>
     Private mValidator As FormValidator
 
-    Sub New(ByVal ViewOnly As Boolean, ByRef mRFIDCtrl As LLRPControl, frmmain As FrmMain)
+    Sub New(ByVal ViewOnly As Boolean, ByRef RFIDCtrl As LLRPControl, MainForm As FrmMain)
         InitializeComponent()
         '' Assign the reference to the main form.
-        mFrmMain = frmmain
+        mFrmMain = MainForm
 
         Me.mViewOnly = ViewOnly
-        Me.mRFIDControl = mRFIDCtrl
+        Me.mRFIDControl = RFIDCtrl
     End Sub
 
     ''' <summary>
@@ -159,8 +159,7 @@ Public Class FrmOptions
 
     Private Sub MenuButton_Click(sender As Object, e As EventArgs) Handles btnRFIDReader.Click, btnSecurity.Click, btnPartList.Click, btnGeneral.Click
         ' TryCast can return Nothing, and HighlightMenuButton accepts Nothing.
-        Dim clkbtn As Button = TryCast(sender, Button)
-        HighlightMenuButton(clkbtn)
+        HighlightMenuButton(TryCast(sender, Button))
     End Sub
 
     ''' <summary>
@@ -172,7 +171,7 @@ Public Class FrmOptions
         If RenleTro.Utility.Security.EncryptStringSHA256(txtCurrentPassword.Text) = App.Configuration.InstalledResourceCode Then
             If txtNewPassword1.Text = txtNewPassword2.Text Then
                 ' change the password
-                App.Configuration.InstalledResourceCode = RenleTro.Utility.Security.EncryptStringSHA256(txtNewPassword1.Text).ToString
+                App.Configuration.InstalledResourceCode = RenleTro.Utility.Security.EncryptStringSHA256(txtNewPassword1.Text)
                 ' This is written at once, so the change persists even if the dialog is then
                 ' cancelled.
                 App.Configuration.Write()
@@ -537,7 +536,6 @@ Public Class FrmOptions
         If fbd.ShowDialog() = DialogResult.OK Then
             Me.txtFileLocation.Text = fbd.SelectedPath
         End If
-        fbd = Nothing
     End Sub
 
 

@@ -381,7 +381,7 @@ Partial Public Class LLRPControl
             End Select
         End Get
     End Property
-    Public ReadOnly Property ModeName As String
+    Public ReadOnly Property ModelName As String
         Get
             Select Case mModelNameCode
                 Case 0
@@ -1053,8 +1053,7 @@ Partial Public Class LLRPControl
         ac.RFTransmitter.Add(New RFTransmitter(1, 0, MyAntenna_TxPower))
 
         ptCmd1 = New C1G2InventoryCommand(False)
-        ' 1000 is the same value as RFIDModeIdentifier.AutoSet.
-        ptCmd1.SubParameters.Add(New C1G2RFControl(1000, 0))
+        ptCmd1.SubParameters.Add(New C1G2RFControl(CUShort(RFIDMode.RFIDModeIdentifier.AutoSet), 0))
         ptCmd1.SubParameters.Add(New C1G2SingulationControl(1, 36, 0))
         ptCmd1.SubParameters.Add(New ImpinjInventorySearchMode(ImpinjInventorySearchType.Dual_Target))
         ac.AirProtocolInventoryCommandSettings.Add(ptCmd1)
@@ -1253,7 +1252,7 @@ Partial Public Class LLRPControl
                 arrEpcWords = Nothing
                 rssi = 0
                 For Each param As Parameter In tagReportData.SubParameters
-                    Select Case CType(param.Type, ParameterType)
+                    Select Case param.Type
                         Case ParameterType.AntennaID
                             antennaId = CType(param, AntennaID).AntennaID
 
@@ -1287,7 +1286,6 @@ Partial Public Class LLRPControl
                             Try
                                 Dim accessSpec As AccessSpecID = TryCast(param, AccessSpecID)
                                 If accessSpec IsNot Nothing Then
-                                    Dim accesSpecId = accessSpec.AccessSpecID
                                 End If
                             Catch ex As Exception
                                 AppLogger.LogMsg(LogLevel.Warning, "Exception attempting tag read: {0}", ex.Message & vbCrLf & ex.ToString)
@@ -1301,12 +1299,12 @@ Partial Public Class LLRPControl
 
                     End Select
                 Next
-                Dim BrivevikTag As EPCEncoding = Nothing
+                Dim epcTag As EPCEncoding = Nothing
 
                 ' Reports with no EPC, or whose EPC the factory rejects, are skipped.
                 If arrEpcWords IsNot Nothing AndAlso arrEpcWords.Length > 0 Then
                     Try
-                        BrivevikTag = EPCEncodingFactory.Create(pcBits, arrEpcWords)
+                        epcTag = EPCEncodingFactory.Create(pcBits, arrEpcWords)
                     Catch ex As Exception
                         AppLogger.LogMsg(LogLevel.Debug_, "Creating Brivevik Tag faulted - unrecogonized tagtype. Tag will be ignored")
                     End Try
@@ -1320,8 +1318,8 @@ Partial Public Class LLRPControl
                         Return
                     Case CtrlState.Running
 
-                        If BrivevikTag IsNot Nothing Then
-                            Call tagActivityList.Add(New TagActivity(CType(BrivevikTag, EPCMemory), antennaId, rssi))
+                        If epcTag IsNot Nothing Then
+                            Call tagActivityList.Add(New TagActivity(epcTag, antennaId, rssi))
                         End If
 
                 End Select
@@ -1448,7 +1446,7 @@ Partial Public Class LLRPControl
     Protected Sub mLLRPComm_OnROAccessReportReceived( _
      ByVal sender As LLRPComm, _
      ByVal ROAccessReport As RO_ACCESS_REPORT)
-        AppLogger.LogMsg(LogLevel.Debug_, "ROAcces Report received: {0}", CType(ROAccessReport, Message).GetXml)
+        AppLogger.LogMsg(LogLevel.Debug_, "ROAcces Report received: {0}", ROAccessReport.GetXml)
         If ROAccessReport IsNot Nothing Then
             ' Reports are only queued here; decoding and the TagObserved event happen on the
             ' worker thread. The enqueue waits for up to ThreadSleep (250 ms).
@@ -1523,7 +1521,6 @@ Partial Public Class LLRPControl
             Select Case param.Type
 
                 Case ParameterType.GeneralDeviceCapabilities
-                    Dim gdc As GeneralDeviceCapabilities = CType(param, GeneralDeviceCapabilities)
                     Call Debug.Print("IndyDB->GENERAL_DEVICE_CAPABILITIES")
                 Case ParameterType.RegulatoryCapabilities
                     Dim rc As RegulatoryCapabilities = CType(param, RegulatoryCapabilities)
@@ -1531,12 +1528,10 @@ Partial Public Class LLRPControl
                     For Each subParam As Parameter In rc.SubParameters
                         Select Case subParam.Type
                             Case ParameterType.UHFBandCapabilities
-                                Dim uhf As UHFBandCapabilities = CType(subParam, UHFBandCapabilities)
                                 Call Debug.Print("IndyDB->UHFBAND_CAPABILITIES")
                         End Select
                     Next
                 Case ParameterType.C1G2LLRPCapabilities
-                    Dim xcap As C1G2LLRPCapabilities = DirectCast(param, C1G2LLRPCapabilities)
                 Case ParameterType.LLRPCapabilities
                 Case Else
             End Select

@@ -53,7 +53,7 @@ Public Class TagManager
         ' A Hashtable grows past this size, so it is only the starting capacity, not a limit.
         TagDataHash = New Hashtable(Def_Max_Tag_List_size)
         Remove_TimeOut = Def_Remove_Time
-        Dup_Report_Time = Def_Remove_Time
+        Dup_Report_Time = Def_Dup_Rpt_Time
         WakeupInterval = Def_Wakeup_Time
 
     End Sub
@@ -97,8 +97,7 @@ Public Class TagManager
                     Case 0
                         exitflag = True
 
-                    ' &H100 + &H2 is 258, the value of WaitHandle.WaitTimeout.
-                    Case &H100 + &H2
+                    Case WaitHandle.WaitTimeout
 
                         Dim d As DateTime = System.DateTime.Now
                         Dim de As IDictionaryEnumerator
@@ -147,9 +146,6 @@ Public Class TagManager
             End Try
         End While
 
-        If KeysList IsNot Nothing Then
-            KeysList = Nothing
-        End If
         ' Once the thread ends the table is Nothing, so later calls that SyncLock on it raise an
         ' exception.
         If TagDataHash IsNot Nothing Then
@@ -199,12 +195,12 @@ Public Class TagManager
                 ' below. A matching pair replaces them with its own timestamps.
                 Dim RemoveCmp As Integer = Now.CompareTo(ThisDateTD.Timestamp.AddMilliseconds(Remove_TimeOut))
                 Dim DupCmp As Integer = Now.CompareTo(ThisDateTD.DuplicateTime.AddMilliseconds(Dup_Report_Time))
-                For Each ThisAtten As TagAntennaPair In AntennaListForProduction
-                    If ThisAtten.TagID = TagId Then
+                For Each pair As TagAntennaPair In AntennaListForProduction
+                    If pair.TagID = TagId Then
                         bHaveReportedThisBefore = True
-                        ThisTAP = ThisAtten
-                        RemoveCmp = Now.CompareTo(ThisAtten.Timestamp.AddMilliseconds(Remove_TimeOut))
-                        DupCmp = Now.CompareTo(ThisAtten.DuplicateTime.AddMilliseconds(Dup_Report_Time))
+                        ThisTAP = pair
+                        RemoveCmp = Now.CompareTo(pair.Timestamp.AddMilliseconds(Remove_TimeOut))
+                        DupCmp = Now.CompareTo(pair.DuplicateTime.AddMilliseconds(Dup_Report_Time))
                         Exit For
                     End If
                 Next
@@ -229,10 +225,10 @@ Public Class TagManager
                     Return ThisDateTD.Status
                 Else
                     AppLogger.LogMsg(LogLevel.DebugInfo, "TagManager:  Unique Antenna n Tag in Queue")
-                    Dim APList As TagAntennaPair = New TagAntennaPair
-                    APList.TagID = TagId
-                    APList.Timestamp = Date.Now
-                    AntennaListForProduction.Add(APList)
+                    Dim newPair As TagAntennaPair = New TagAntennaPair
+                    newPair.TagID = TagId
+                    newPair.Timestamp = Date.Now
+                    AntennaListForProduction.Add(newPair)
                     ' The count rises only when the tag has no pair in AntennaListForProduction
                     ' yet.
                     m_ProductionCount += 1
@@ -241,10 +237,10 @@ Public Class TagManager
             Else
                 AppLogger.LogMsg(LogLevel.DebugInfo, "TagManager:  New Tag Added to Queue")
                 TagDataHash.Add(TagId, New TagData(TagId))
-                Dim APList As TagAntennaPair = New TagAntennaPair
-                APList.TagID = TagId
-                APList.Timestamp = Date.Now
-                AntennaListForProduction.Add(APList)
+                Dim newPair As TagAntennaPair = New TagAntennaPair
+                newPair.TagID = TagId
+                newPair.Timestamp = Date.Now
+                AntennaListForProduction.Add(newPair)
                 m_ProductionCount += 1
                 Return TagStatus.[New]
             End If

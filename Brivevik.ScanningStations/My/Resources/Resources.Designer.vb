@@ -21,9 +21,9 @@ Namespace My.Resources
             End Get
         End Property
 
-        Friend ReadOnly Property renletro_72553f8f6f61367528f00422928013c0() As System.Drawing.Bitmap
+        Friend ReadOnly Property RenleTroLogo() As System.Drawing.Bitmap
             Get
-                Return CType(ResourceManager.GetObject("renletro_72553f8f6f61367528f00422928013c0"), System.Drawing.Bitmap)
+                Return CType(ResourceManager.GetObject("RenleTroLogo"), System.Drawing.Bitmap)
             End Get
         End Property
 
