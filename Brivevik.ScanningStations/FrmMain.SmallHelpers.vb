@@ -1,5 +1,5 @@
 ''' <summary>
-''' Bodies for names that the other parts of FrmMain call and that were not written elsewhere.
+''' Small helpers of FrmMain: form set-up, clearing the order, tag and part lists, the scan button and the counters.
 ''' </summary>
 Partial Public Class FrmMain
 
