@@ -10,7 +10,7 @@ Imports Xunit
 Namespace Brivevik.Tests
 
     ''' <summary>
-    ''' 002's clients against the Core service stand-in, started in-process on 127.0.0.1:18731-18733
+    ''' The Core library's clients against the Core service stand-in, started in-process on 127.0.0.1:18731-18733
     ''' (the endpoints of tests/App.config). One class, so these tests never share the ports or the
     ''' local observation store at the same time.
     ''' </summary>

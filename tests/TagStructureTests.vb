@@ -4,7 +4,7 @@ Imports Xunit
 
 Namespace Brivevik.Tests
 
-    ''' <summary>Brivevik96 through 001's own conversions, with the tag data stand-in beneath.</summary>
+    ''' <summary>Brivevik96 through the tag structure library's own conversions, with the tag data stand-in beneath.</summary>
     Public Class TagStructureTests
 
         ' PC 0x3109: 6 words, toggle bit, AFI 9 (filter value 1); partition 5, company prefix 614141,

@@ -1,4 +1,4 @@
-' Runs 002's UI client (CoreUIClientControl) and embedded client (CoreServiceEmbeddedClient) against the
+' Runs the Core library's UI client (CoreUIClientControl) and embedded client (CoreServiceEmbeddedClient) against the
 ' started Core service stand-in and prints what came back. Usage: CoreExample.exe [activation key]
 Imports System.Threading
 Imports RenleTro.Brivevik.Core
