@@ -708,14 +708,14 @@ Partial Public Class CoreClientControl
                                 SyncQueue(25)
                                 'maybe some bad entries cannot be transferred, and cause queue to max out... but does not throw exception...
                                 Dim key As Integer = 0
-                                Dim ret As Observation = Nothing
+                                Dim storedObs As Observation = Nothing
                                 Dim reply As CoreResponse = Nothing
                                 Dim count As Integer = 0
 
                                 While (Not (m_ObsStore.IsEmpty())) AndAlso (count <= 25)
                                     count += 1
-                                    If (m_ObsStore.TryGetObservation(key, ret)) Then
-                                        LogObservationInternal(ret, reply)
+                                    If (m_ObsStore.TryGetObservation(key, storedObs)) Then
+                                        LogObservationInternal(storedObs, reply)
                                         If reply IsNot Nothing AndAlso Not reply.IsError Then m_ObsStore.RemoveObservation(key)
                                     End If
                                 End While
@@ -731,9 +731,9 @@ Partial Public Class CoreClientControl
                                 Dim count As Integer = 0
                                 While (m_ObsQueue.IsEmpty = False) AndAlso (count <= 25)
                                     count += 1
-                                    Dim ret As CoreResponse = Nothing
-                                    LogObservationInternal(m_ObsQueue.Peek, ret)
-                                    If ret IsNot Nothing AndAlso Not ret.IsError Then
+                                    Dim reply As CoreResponse = Nothing
+                                    LogObservationInternal(m_ObsQueue.Peek, reply)
+                                    If reply IsNot Nothing AndAlso Not reply.IsError Then
                                         m_ObsQueue.Dequeue()
                                     End If
                                 End While
@@ -938,8 +938,7 @@ Partial Public Class CoreClientControl
             Try
                 'IMPORTANT: Only send if we are authenticated....
                 If (IsAuthenticated()) Then
-                    Dim reply As CoreResponse = Nothing
-                    reply = m_Cli.SetStationStatus(m_StationAuthToken, m_StationStatus)
+                    Dim reply As CoreResponse = m_Cli.SetStationStatus(m_StationAuthToken, m_StationStatus)
                     If (reply.ErrCode = ErrorCode.NotAuthorized) Then
                         If (AuthenticateStation()) Then reply = m_Cli.SetStationStatus(m_StationAuthToken, m_StationStatus)
                     End If

@@ -203,8 +203,8 @@ Public Class Observation
 
 	Public ReadOnly Property ObsTypeAsString As String
 		Get
-			Dim rtnStatus As String = ObservationTypeToString(ObsType)
-			If (rtnStatus IsNot Nothing) Then Return rtnStatus
+			Dim typeName As String = ObservationTypeToString(ObsType)
+			If (typeName IsNot Nothing) Then Return typeName
 			Return "Unknown"
 		End Get
 	End Property
